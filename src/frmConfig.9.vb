@@ -575,4 +575,48 @@ Partial Public Class frmConfig
             VerifyModbusResponse = False
         End If
     End Function
+
+    'Send one 2048 bytes frame of program data: address, &H41, frame number, data, CRC
+    'The gateway answers address, &H41, frame number, finish byte (1 = finished), CRC
+    Public Function TransmitOneFrame(ByRef transmitBuf() As Byte, ByVal FrameNo As Byte, ByRef Program_Finished As Boolean) As Boolean
+        Dim Req(2052) As Byte
+        Dim Response(5) As Byte
+        Dim LenReceived As UInt16
+        Dim Addr As Byte = Convert.ToByte(txtCurrentModbusAddr.Text)
+        Dim Deadline As Date
+
+        Req(0) = Addr
+        Req(1) = &H41S
+        Req(2) = FrameNo
+        Array.Copy(transmitBuf, 0, Req, 3, 2048)
+        CheckSum = MODBUSReturnCRC(Req, 2051)
+        Req(2051) = (CheckSum And &HFFS)
+        Req(2052) = CheckSum >> 8
+
+        SerialPort1.DiscardInBuffer()
+        SerialPort1.DiscardOutBuffer()
+        SerialPort1.Write(Req, 0, 2053)
+        Do While SerialPort1.BytesToWrite > 0
+            Threading.Thread.Sleep(10)
+        Loop
+
+        LenReceived = 0
+        Deadline = Date.Now.AddMilliseconds(SerialPort1.ReadTimeout)
+        Do While LenReceived < 6 AndAlso Date.Now < Deadline
+            If SerialPort1.BytesToRead > 0 Then
+                Response(LenReceived) = CByte(SerialPort1.ReadByte)
+                LenReceived += 1
+            Else
+                Threading.Thread.Sleep(5)
+            End If
+        Loop
+
+        If LenReceived = 6 AndAlso VerifyModbusResponse(Response, LenReceived, Addr, &H41S) AndAlso Response(2) = FrameNo Then
+            Program_Finished = (Response(3) = 1)
+            StatusProgress.Value = (FrameNo + 1) * 2048
+            TransmitOneFrame = True
+        Else
+            TransmitOneFrame = False
+        End If
+    End Function
 End Class
