@@ -30,6 +30,7 @@ Partial Public Class frmConfig
                 MsgBox("Slave address range: 1 to 247")
                 txtCurrentModbusAddr.SelectAll()
                 e.Cancel = True
+                Exit Sub
             End If
             If (cmbCurrentModbusMode.SelectedIndex = 1 AndAlso Convert.ToInt16(txtCurrentModbusAddr.Text) > 255) OrElse (Convert.ToInt16(txtCurrentModbusAddr.Text) = 0) Then
                 MsgBox("Slave address range: 1 to 255")
@@ -53,6 +54,7 @@ Partial Public Class frmConfig
                 MsgBox("Slave address range: 1 to 247")
                 txtNewModbusAddr.SelectAll()
                 e.Cancel = True
+                Exit Sub
             End If
             If (cmbNewModbusMode.SelectedIndex = 1 AndAlso Convert.ToInt16(txtNewModbusAddr.Text) > 255) OrElse (Convert.ToInt16(txtNewModbusAddr.Text) = 0) Then
                 MsgBox("Slave address range: 1 to 255")

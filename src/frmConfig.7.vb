@@ -297,9 +297,10 @@ Partial Public Class frmConfig
 
     ''' <summary>
     ''' Rewrites column 0 in all six tables, not just the visible pair. This keeps the other CAN
-    ''' modes consistent with the new addressing.
+    ''' modes consistent with the new addressing. It runs when the user picks a mode, not when a
+    ''' loaded file sets it, since the file's tables already use that file's addressing.
     ''' </summary>
-    Private Sub cmbModbusNewMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbNewModbusMode.SelectedIndexChanged
+    Private Sub cmbModbusNewMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbNewModbusMode.SelectionChangeCommitted
         Dim addr As Integer
         Dim i As Integer
 

@@ -58,6 +58,37 @@ Public Class FormHarness
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Picks an entry of a combo box as a user does: selects it and commits the choice.</summary>
+    Public Sub Choose(name As String, index As Integer)
+        Dim box = CType(Item(name), ComboBox)
+        box.SelectedIndex = index
+        GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", Hidden).Invoke(box, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Types text into a text box and leaves it: Validating, then Validated unless refused.</summary>
+    Public Function Enter(name As String, value As String) As Boolean
+        Dim box = CType(Item(name), Control)
+        box.Text = value
+        Dim e As New System.ComponentModel.CancelEventArgs
+        GetType(Control).GetMethod("OnValidating", Hidden).Invoke(box, {e})
+        If Not e.Cancel Then GetType(Control).GetMethod("OnValidated", Hidden).Invoke(box, {EventArgs.Empty})
+        Return Not e.Cancel
+    End Function
+
+    ''' <summary>Edits one cell of a grid as a user does: starts editing, types, ends the edit.</summary>
+    Public Sub Edit(gridName As String, row As Integer, column As Integer, value As String)
+        Dim grid = CType(Item(gridName), DataGridView)
+        grid.CurrentCell = grid.Rows(row).Cells(column)
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = value
+        grid.EndEdit()
+        Application.DoEvents()
+    End Sub
+
+    Public Function Grid(name As String) As DataGridView
+        Return CType(Item(name), DataGridView)
+    End Function
+
     ''' <summary>Calls a private method of the form, such as an event handler.</summary>
     Public Function Invoke(name As String, ParamArray args As Object()) As Object
         Return GetType(frmConfig).GetMethod(name, Hidden).Invoke(Form, args)
@@ -126,7 +157,8 @@ Public Class FormHarness
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Form.IsDisposed Then
-            Form.Close()
+            ' Closing validates the field last typed in, which may refuse it with a message.
+            Answering(AddressOf Form.Close)
             Form.Dispose()
         End If
         Environment.CurrentDirectory = OldFolder

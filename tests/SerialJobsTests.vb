@@ -80,7 +80,7 @@ Public Class SerialJobsTests
             CType(h.Item("cmbNewParityComboBox"), ComboBox).SelectedIndex = 0
             CType(h.Item("cmbNewStopbits"), ComboBox).SelectedIndex = 0
             ' JBus numbers the registers one lower: inputs 30022 and 30023, holdings 40022 and 40023.
-            CType(h.Item("cmbNewModbusMode"), ComboBox).SelectedIndex = 1
+            h.Choose("cmbNewModbusMode", 1)
 
             Assert.Equal({"Success!"}, FormHarness.Answering(Sub() h.Click("btnProgram")))
 
