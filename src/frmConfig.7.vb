@@ -133,7 +133,7 @@ Partial Public Class frmConfig
                         MsgBox("You cannot select last empty line")
                         Exit Sub
                     End If
-                    Me.dgvInputTable.Rows.RemoveAt(iIndex)
+                    Me.inputData_J1939.DefaultView.Delete(iIndex)
                 Next
             Case 1
                 For iTimes = 0 To iTotalRows - 1
@@ -142,7 +142,7 @@ Partial Public Class frmConfig
                         MsgBox("You cannot select last empty line")
                         Exit Sub
                     End If
-                    Me.dgvInputTable.Rows.RemoveAt(iIndex)
+                    Me.inputData_CAN_11.DefaultView.Delete(iIndex)
                 Next
             Case 2
                 For iTimes = 0 To iTotalRows - 1
@@ -151,7 +151,7 @@ Partial Public Class frmConfig
                         MsgBox("You cannot select last empty line")
                         Exit Sub
                     End If
-                    Me.dgvInputTable.Rows.RemoveAt(iIndex)
+                    Me.inputData_CAN_29.DefaultView.Delete(iIndex)
                 Next
         End Select
     End Sub
@@ -260,7 +260,7 @@ Partial Public Class frmConfig
                         MsgBox("You cannot select last empty line")
                         Exit Sub
                     End If
-                    Me.dgvOutputTable.Rows.RemoveAt(iIndex)
+                    Me.outputData_J1939.DefaultView.Delete(iIndex)
                 Next
             Case 1
                 For iTimes = 0 To iTotalRows - 1
@@ -269,7 +269,7 @@ Partial Public Class frmConfig
                         MsgBox("You cannot select last empty line")
                         Exit Sub
                     End If
-                    Me.dgvOutputTable.Rows.RemoveAt(iIndex)
+                    Me.outputData_CAN_11.DefaultView.Delete(iIndex)
                 Next
             Case 2
                 For iTimes = 0 To iTotalRows - 1
@@ -278,7 +278,7 @@ Partial Public Class frmConfig
                         MsgBox("You cannot select last empty line")
                         Exit Sub
                     End If
-                    Me.dgvOutputTable.Rows.RemoveAt(iIndex)
+                    Me.outputData_CAN_29.DefaultView.Delete(iIndex)
                 Next
         End Select
     End Sub
