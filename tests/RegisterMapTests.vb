@@ -124,6 +124,27 @@ Public Class RegisterMapTests
     End Sub
 
     <Fact>
+    Public Sub Addresses_FollowTheRangeOfTheModbusMode()
+        Using h = OpenMapTab()
+            Dim answers = FormHarness.Answering(
+                Sub()
+                    h.Edit("dgvInputTable", 0, 0, "39150")
+                    h.Choose("cmbNewModbusMode", 1)
+                    SelectRow(h, "dgvInputTable", 0)
+                    h.Click("btnInputInsert")
+                    h.Edit("dgvInputTable", 1, 0, "39150")
+                    h.Edit("dgvOutputTable", 0, 0, "49100")
+                End Sub)
+            Assert.Equal({"Modbus Input Registers address must be 30001 to 40000 but not 39101 to 39199",
+                          "JBUS Input Registers address Cannot be 39100 to 39198, and cannot be minus and over 65535",
+                          "JBUS Holding Registers address Cannot be 49100, and cannot be minus and over 65535"}, answers)
+            ' Modbus: back to 30001; JBus: first register 0, then the next free address after it.
+            Assert.Equal({0, 1, 30023}, Addresses(h, "dgvInputTable"))
+            Assert.Equal(0, h.Grid("dgvOutputTable").Rows(0).Cells(0).Value)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DataError_IsShownInAMessageBox()
         Using h = OpenMapTab()
             Dim answers = FormHarness.Answering(Sub() h.Edit("dgvOutputTable", 0, 2, "abc"))
