@@ -29,6 +29,11 @@ Public Class EditingJobsTests
             Assert.Equal("1237", h.Text("txtMfgCode"))
             Assert.Equal("262143", h.Text("txtIdentity"))
             Assert.Equal("88", h.Text("txtName5"))
+            h.Choose("cmbVehicleSystemInstance", 9)
+            h.Choose("cmbECUInstance", 3)
+            CType(h.Item("chkArbitaryAddrCapable"), CheckBox).Checked = False
+            Assert.Equal("69", h.Text("txtName8"))
+            Assert.Equal("8B", h.Text("txtName5"))
             Assert.Equal({"You must type HEX byte", "Function Instance range: 0 to 31"}, answers)
         End Using
     End Sub
