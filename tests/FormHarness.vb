@@ -85,6 +85,19 @@ Public Class FormHarness
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Connects to the named port (a stand-in's pty in the working folder).</summary>
+    Public Sub Connect(port As String)
+        Item("PortNameTextBox").Text = port
+        Assert.Empty(Answering(Sub() Click("ConnectBut")))
+        Assert.True(CType(Item("SerialPort1"), IO.Ports.SerialPort).IsOpen)
+    End Sub
+
+    ''' <summary>Brings the Registers Map tab to the front, so that its buttons can be clicked.</summary>
+    Public Sub ShowMapTab()
+        CType(Item("TabMap"), TabControl).SelectedIndex = 1
+        Application.DoEvents()
+    End Sub
+
     Public Function Grid(name As String) As DataGridView
         Return CType(Item(name), DataGridView)
     End Function

@@ -4,14 +4,6 @@
 ''' </summary>
 Public Class ProgramChecksTests
 
-    ''' <summary>Connects to the stand-in and opens the Registers Map tab.</summary>
-    Private Shared Sub Connect(h As FormHarness)
-        h.Item("PortNameTextBox").Text = "COM5"
-        h.Click("ConnectBut")
-        CType(h.Item("TabMap"), TabControl).SelectedIndex = 1
-        Application.DoEvents()
-    End Sub
-
     ''' <summary>Clicks Program Config on the Registers Map tab; returns the first line of each message.</summary>
     Private Shared Function Program(h As FormHarness) As String()
         Return FormHarness.Answering(Sub() h.Click("btnProgram2")).Select(Function(m) m.Split(ControlChars.Cr, ControlChars.Lf)(0)).ToArray()
@@ -31,7 +23,8 @@ Public Class ProgramChecksTests
     <Fact>
     Public Sub Checks_HighlightEmptyOverlappingOutOfRangeAndSharedCells()
         Using h As New FormHarness(), gateway As New GatewayStandIn(Environment.CurrentDirectory, 1, "modbus")
-            Connect(h)
+            h.Connect("COM5")
+            h.ShowMapTab()
             h.Table("inputData_J1939").Rows(0)(3) = DBNull.Value
             Assert.Equal({"Please check Red Cells which need data."}, Program(h))
             Assert.Equal(Color.Red, Colour(h, "dgvInputTable", 0, 3))
@@ -59,7 +52,8 @@ Public Class ProgramChecksTests
     <Fact>
     Public Sub Checks_RefuseTooManyIdsBytesOrRegisters()
         Using h As New FormHarness(), gateway As New GatewayStandIn(Environment.CurrentDirectory, 1, "modbus")
-            Connect(h)
+            h.Connect("COM5")
+            h.ShowMapTab()
             ' 13 IDs with 13 different values in each of PS, PF and the high 13 bits: 13 ^ 3 = 2197 slots.
             h.Choose("cmbCANMode", 2)
             Fill(h.Table("inputData_CAN_29"), Enumerable.Range(1, 13).Select(Function(k) New Object() {30000 + k, 2, k << 16 Or k << 8 Or k, 100, 1}).ToArray())

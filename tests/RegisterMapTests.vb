@@ -6,8 +6,7 @@ Public Class RegisterMapTests
 
     Private Shared Function OpenMapTab(Optional prepare As Action = Nothing) As FormHarness
         Dim h As New FormHarness(prepare)
-        CType(h.Item("TabMap"), TabControl).SelectedIndex = 1
-        Application.DoEvents()
+        h.ShowMapTab()
         Return h
     End Function
 

@@ -8,12 +8,6 @@ Public Class SerialJobsTests
         Return CType(h.Item("SerialPort1"), SerialPort)
     End Function
 
-    Private Shared Sub Connect(h As FormHarness, name As String)
-        h.Item("PortNameTextBox").Text = name
-        Assert.Empty(FormHarness.Answering(Sub() h.Click("ConnectBut")))
-        Assert.True(Port(h).IsOpen)
-    End Sub
-
     <Fact>
     Public Sub ScanAvailableCom_ReportsTheStandInsPort()
         Using h As New FormHarness()
@@ -33,7 +27,7 @@ Public Class SerialJobsTests
             CType(h.Item("cmbRS485BaudRate"), ComboBox).SelectedIndex = 2
             CType(h.Item("ParityComboBox"), ComboBox).SelectedIndex = 2
             CType(h.Item("cmbStopbits"), ComboBox).SelectedIndex = 1
-            Connect(h, "COM5")
+            h.Connect("COM5")
             Assert.Equal(19200, Port(h).BaudRate)
             Assert.Equal(Parity.Even, Port(h).Parity)
             Assert.Equal(StopBits.Two, Port(h).StopBits)
@@ -62,7 +56,7 @@ Public Class SerialJobsTests
     Public Sub ScanAddress_FindsTheGatewaysAddressAndMode(mode As String, address As Integer, message As String, modeIndex As Integer)
         Using h As New FormHarness(), gateway As New GatewayStandIn(Environment.CurrentDirectory, address, mode)
             CType(h.Item("cmbCurrentModbusMode"), ComboBox).SelectedIndex = 1 - modeIndex
-            Connect(h, "COM5")
+            h.Connect("COM5")
             Assert.Equal({message}, FormHarness.Answering(Sub() h.Click("btnScanModbusID")))
             Assert.Equal(CStr(address), h.Text("txtCurrentModbusAddr"))
             Assert.Equal(modeIndex, h.Index("cmbCurrentModbusMode"))
@@ -74,7 +68,7 @@ Public Class SerialJobsTests
         Using h As New FormHarness(), gateway As New GatewayStandIn(Environment.CurrentDirectory, 1, "modbus")
             CType(h.Item("ParityComboBox"), ComboBox).SelectedIndex = 2
             CType(h.Item("cmbStopbits"), ComboBox).SelectedIndex = 1
-            Connect(h, "COM5")
+            h.Connect("COM5")
             h.Item("txtNewModbusAddr").Text = "9"
             CType(h.Item("cmbRS485NewBaudRate"), ComboBox).SelectedIndex = 4
             CType(h.Item("cmbNewParityComboBox"), ComboBox).SelectedIndex = 0
@@ -112,8 +106,8 @@ Public Class SerialJobsTests
     <Fact>
     Public Sub ProgramConfig_WithNoGatewayAnswering_SaysTheCommandFailed()
         Using h As New FormHarness(), gateway As New GatewayStandIn(Environment.CurrentDirectory, 7, "modbus")
-            Connect(h, "COM5")
-            CType(h.Item("TabMap"), TabControl).SelectedIndex = 1
+            h.Connect("COM5")
+            h.ShowMapTab()
             Dim messages = FormHarness.Answering(Sub() h.Click("btnProgram2"))
             Assert.Equal({"Fail to send program command. Please check RS485 current address, Current Baudrate/Parity/StopBit/rs485Mode"}, messages)
             Assert.DoesNotContain("frame", gateway.Log())
