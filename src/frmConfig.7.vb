@@ -297,13 +297,15 @@ Partial Public Class frmConfig
 
     ''' <summary>
     ''' Rewrites column 0 in all six tables, not just the visible pair. This keeps the other CAN
-    ''' modes consistent with the new addressing. It runs when the user picks a mode, not when a
-    ''' loaded file sets it, since the file's tables already use that file's addressing.
+    ''' modes consistent with the new addressing. CommuParam.RS485NewMode holds the mode the tables
+    ''' use: picking that mode again, or Param2Form setting a loaded file's mode, leaves them as they are.
     ''' </summary>
-    Private Sub cmbModbusNewMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbNewModbusMode.SelectionChangeCommitted
+    Private Sub cmbModbusNewMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbNewModbusMode.SelectedIndexChanged
         Dim addr As Integer
         Dim i As Integer
 
+        If CommuParam Is Nothing OrElse Me.cmbNewModbusMode.SelectedIndex = CommuParam.RS485NewMode Then Exit Sub
+        CommuParam.RS485NewMode = Me.cmbNewModbusMode.SelectedIndex
 
         If Me.cmbNewModbusMode.SelectedIndex = 0 Then ' new modbus mode
             For i = 0 To Me.inputData_J1939.Rows.Count - 1

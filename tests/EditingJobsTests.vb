@@ -87,7 +87,10 @@ Public Class EditingJobsTests
         Using h As New FormHarness()
             Dim names = {"inputData_J1939", "inputData_CAN_11", "inputData_CAN_29", "outputData_J1939", "outputData_CAN_11", "outputData_CAN_29"}
             Dim before = names.Select(Function(n) CInt(h.Table(n).Rows(0)(0))).ToArray()
+            h.Choose("cmbNewModbusMode", 0)
+            Assert.Equal(before, names.Select(Function(n) CInt(h.Table(n).Rows(0)(0))))
             h.Item("txtNewModbusAddr").Text = "250"
+            h.Choose("cmbNewModbusMode", 1)
             h.Choose("cmbNewModbusMode", 1)
             Assert.Equal(before.Select(Function(a) a - 1), names.Select(Function(n) CInt(h.Table(n).Rows(0)(0))))
             Dim answers = FormHarness.Answering(Sub() h.Choose("cmbNewModbusMode", 0))

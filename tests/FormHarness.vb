@@ -58,11 +58,14 @@ Public Class FormHarness
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Picks an entry of a combo box as a user does: selects it and commits the choice.</summary>
+    ''' <summary>Picks an entry of a combo box as a click in its list does under Mono: selects it, commits
+    ''' the choice, and raises SelectedIndexChanged also when the entry was already chosen.</summary>
     Public Sub Choose(name As String, index As Integer)
         Dim box = CType(Item(name), ComboBox)
+        Dim same = box.SelectedIndex = index
         box.SelectedIndex = index
         GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", Hidden).Invoke(box, {EventArgs.Empty})
+        If same Then GetType(ComboBox).GetMethod("OnSelectedIndexChanged", Hidden).Invoke(box, {EventArgs.Empty})
     End Sub
 
     ''' <summary>Types text into a text box and leaves it: Validating, then Validated unless refused.</summary>
