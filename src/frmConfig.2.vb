@@ -141,10 +141,12 @@ Partial Public Class frmConfig
     End Sub
 
     Private Sub frmConfig_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        ' The form's values are taken before the file is emptied, so that a value that does not
+        ' convert leaves the last session as it was.
+        Form2Param()
         Dim FS As New FileStream("Garneza_Cur.cfg", FileMode.Create, FileAccess.Write)
         Dim BF As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
-        Form2Param()
         BF.Serialize(FS, CommuParam)
         BF.Serialize(FS, inputData_J1939)
         BF.Serialize(FS, inputData_CAN_11)
@@ -269,21 +271,28 @@ Partial Public Class frmConfig
         dgvInputTable.Sort(dgvInputTable.Columns(0), System.ComponentModel.ListSortDirection.Ascending)
         dgvOutputTable.Sort(dgvOutputTable.Columns(0), System.ComponentModel.ListSortDirection.Ascending)
 
-        Dim FS As New FileStream("Garneza_Cur.cfg", FileMode.Open, FileAccess.Read)
-        Dim BF As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+        Try
+            Using FS As New FileStream("Garneza_Cur.cfg", FileMode.Open, FileAccess.Read)
+                Dim BF As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter With {.Binder = New CfgBinder}
 
-        CommuParam = BF.Deserialize(FS)
+                CommuParam = BF.Deserialize(FS)
 
-        inputData_J1939 = BF.Deserialize(FS)
-        inputData_CAN_11 = BF.Deserialize(FS)
+                inputData_J1939 = BF.Deserialize(FS)
+                inputData_CAN_11 = BF.Deserialize(FS)
 
-        inputData_CAN_29 = BF.Deserialize(FS)
-        outputData_J1939 = BF.Deserialize(FS)
-        outputData_CAN_11 = BF.Deserialize(FS)
-        outputData_CAN_29 = BF.Deserialize(FS)
+                inputData_CAN_29 = BF.Deserialize(FS)
+                outputData_J1939 = BF.Deserialize(FS)
+                outputData_CAN_11 = BF.Deserialize(FS)
+                outputData_CAN_29 = BF.Deserialize(FS)
 
-        Param2Form()
-        FS.Close()
+                Param2Form()
+            End Using
+        Catch ex As Exception
+            ' No last session, or one that cannot be read: the window keeps the values set above.
+            CommuParam = New ParameterCOM
+            Form2Param()
+            Param2Form()
+        End Try
 
         LoadDone = True
     End Sub

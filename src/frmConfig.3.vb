@@ -18,7 +18,7 @@ Partial Public Class frmConfig
     End Sub
 
     Private Sub txtCurrentModbusAddr_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtCurrentModbusAddr.Validating
-        Dim rx As Regex = New Regex("^\+?\d+\s*$")
+        Dim rx As Regex = New Regex("^\+?\d{1,9}\s*$")
 
         If (Not rx.IsMatch(txtCurrentModbusAddr.Text)) Then
             MsgBox("You must type positive integer")
@@ -26,13 +26,13 @@ Partial Public Class frmConfig
             e.Cancel = True
             Exit Sub
         Else
-            If (cmbCurrentModbusMode.SelectedIndex = 0 AndAlso Convert.ToInt16(txtCurrentModbusAddr.Text) > 247) OrElse (Convert.ToInt16(txtCurrentModbusAddr.Text) = 0) Then
+            If (cmbCurrentModbusMode.SelectedIndex = 0 AndAlso Convert.ToInt32(txtCurrentModbusAddr.Text) > 247) OrElse (Convert.ToInt32(txtCurrentModbusAddr.Text) = 0) Then
                 MsgBox("Slave address range: 1 to 247")
                 txtCurrentModbusAddr.SelectAll()
                 e.Cancel = True
                 Exit Sub
             End If
-            If (cmbCurrentModbusMode.SelectedIndex = 1 AndAlso Convert.ToInt16(txtCurrentModbusAddr.Text) > 255) OrElse (Convert.ToInt16(txtCurrentModbusAddr.Text) = 0) Then
+            If (cmbCurrentModbusMode.SelectedIndex = 1 AndAlso Convert.ToInt32(txtCurrentModbusAddr.Text) > 255) OrElse (Convert.ToInt32(txtCurrentModbusAddr.Text) = 0) Then
                 MsgBox("Slave address range: 1 to 255")
                 txtCurrentModbusAddr.SelectAll()
                 e.Cancel = True
@@ -42,7 +42,7 @@ Partial Public Class frmConfig
     End Sub
 
     Private Sub txtNewModbusAddr_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtNewModbusAddr.Validating
-        Dim rx As Regex = New Regex("^\+?\d+\s*$")
+        Dim rx As Regex = New Regex("^\+?\d{1,9}\s*$")
 
         If (Not rx.IsMatch(txtNewModbusAddr.Text)) Then
             MsgBox("You must type positive integer")
@@ -50,13 +50,13 @@ Partial Public Class frmConfig
             e.Cancel = True
             Exit Sub
         Else
-            If (cmbNewModbusMode.SelectedIndex = 0 AndAlso Convert.ToInt16(txtNewModbusAddr.Text) > 247) OrElse (Convert.ToInt16(txtNewModbusAddr.Text) = 0) Then
+            If (cmbNewModbusMode.SelectedIndex = 0 AndAlso Convert.ToInt32(txtNewModbusAddr.Text) > 247) OrElse (Convert.ToInt32(txtNewModbusAddr.Text) = 0) Then
                 MsgBox("Slave address range: 1 to 247")
                 txtNewModbusAddr.SelectAll()
                 e.Cancel = True
                 Exit Sub
             End If
-            If (cmbNewModbusMode.SelectedIndex = 1 AndAlso Convert.ToInt16(txtNewModbusAddr.Text) > 255) OrElse (Convert.ToInt16(txtNewModbusAddr.Text) = 0) Then
+            If (cmbNewModbusMode.SelectedIndex = 1 AndAlso Convert.ToInt32(txtNewModbusAddr.Text) > 255) OrElse (Convert.ToInt32(txtNewModbusAddr.Text) = 0) Then
                 MsgBox("Slave address range: 1 to 255")
                 txtNewModbusAddr.SelectAll()
                 e.Cancel = True
@@ -66,7 +66,7 @@ Partial Public Class frmConfig
     End Sub
 
     Private Sub txtJ1939Address_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtJ1939Address.Validating
-        Dim rx As Regex = New Regex("^\+?\d+\s*$")
+        Dim rx As Regex = New Regex("^\+?\d{1,9}\s*$")
 
         If (Not rx.IsMatch(txtJ1939Address.Text)) Then
             MsgBox("You must type decimal integer")
@@ -75,7 +75,7 @@ Partial Public Class frmConfig
             Exit Sub
         End If
 
-        If (Convert.ToInt16(txtJ1939Address.Text) > 253) Then
+        If (Convert.ToInt32(txtJ1939Address.Text) > 253) Then
             MsgBox("J1939 address range: 0 to 253")
             txtJ1939Address.SelectAll()
             e.Cancel = True
@@ -177,7 +177,7 @@ Partial Public Class frmConfig
 
     Private Sub txtName_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtName1.Validating, txtName2.Validating, txtName3.Validating, txtName4.Validating, _
                                                                                                      txtName5.Validating, txtName6.Validating, txtName7.Validating, txtName8.Validating
-        Dim rx As Regex = New Regex("^\+?[0-9a-fA-F]{1,2}\s*$")
+        Dim rx As Regex = New Regex("^\+?[0-9a-fA-F]{1,2}$")
 
         If (Not rx.IsMatch(sender.Text)) Then
             MsgBox("You must type HEX byte")
@@ -195,7 +195,7 @@ Partial Public Class frmConfig
     End Sub
 
     Private Sub txtFuction_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtFuction.Validating
-        Dim rx As Regex = New Regex("^\+?\d+\s*$")
+        Dim rx As Regex = New Regex("^\+?\d{1,9}\s*$")
 
         If (Not rx.IsMatch(txtFuction.Text)) Then
             MsgBox("You must type 0 to 255 integer")
@@ -204,7 +204,7 @@ Partial Public Class frmConfig
             Exit Sub
         End If
 
-        If (Convert.ToInt16(txtFuction.Text) > 255) Then
+        If (Convert.ToInt32(txtFuction.Text) > 255) Then
             MsgBox("Function range: 0 to 255")
             txtFuction.SelectAll()
             e.Cancel = True
@@ -225,7 +225,7 @@ Partial Public Class frmConfig
     End Sub
 
     Private Sub txtFunctionInstance_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtFunctionInstance.Validating
-        Dim rx As Regex = New Regex("^\+?\d+\s*$")
+        Dim rx As Regex = New Regex("^\+?\d{1,9}\s*$")
 
         If (Not rx.IsMatch(txtFunctionInstance.Text)) Then
             MsgBox("You must type 0 to 31 integer")
@@ -234,7 +234,7 @@ Partial Public Class frmConfig
             Exit Sub
         End If
 
-        If (Convert.ToInt16(txtFunctionInstance.Text) > 31) Then
+        If (Convert.ToInt32(txtFunctionInstance.Text) > 31) Then
             MsgBox("Function Instance range: 0 to 31")
             txtFunctionInstance.SelectAll()
             e.Cancel = True
@@ -255,7 +255,7 @@ Partial Public Class frmConfig
     End Sub
 
     Private Sub txtVehicleSystem_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtVehicleSystem.Validating
-        Dim rx As Regex = New Regex("^\+?\d+\s*$")
+        Dim rx As Regex = New Regex("^\+?\d{1,9}\s*$")
 
         If (Not rx.IsMatch(txtVehicleSystem.Text)) Then
             MsgBox("You must type 0 to 127 integer")
@@ -264,7 +264,7 @@ Partial Public Class frmConfig
             Exit Sub
         End If
 
-        If (Convert.ToInt16(txtVehicleSystem.Text) > 127) Then
+        If (Convert.ToInt32(txtVehicleSystem.Text) > 127) Then
             MsgBox("Vehicle System range: 0 to 127")
             txtVehicleSystem.SelectAll()
             e.Cancel = True
@@ -290,7 +290,7 @@ Partial Public Class frmConfig
     End Sub
 
     Private Sub txtIdentity_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtIdentity.Validating
-        Dim rx As Regex = New Regex("^\+?\d+\s*$")
+        Dim rx As Regex = New Regex("^\+?\d{1,9}\s*$")
 
         If (Not rx.IsMatch(txtIdentity.Text)) Then
             MsgBox("You must type 0 to 2097151 integer")
@@ -322,7 +322,7 @@ Partial Public Class frmConfig
     End Sub
 
     Private Sub txtMfgCode_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtMfgCode.Validating
-        Dim rx As Regex = New Regex("^\+?\d+\s*$")
+        Dim rx As Regex = New Regex("^\+?\d{1,9}\s*$")
 
         If (Not rx.IsMatch(txtMfgCode.Text)) Then
             MsgBox("You must type 0 to 2047 integer")
@@ -331,7 +331,7 @@ Partial Public Class frmConfig
             Exit Sub
         End If
 
-        If (Convert.ToInt16(txtMfgCode.Text) > 2047) Then
+        If (Convert.ToInt32(txtMfgCode.Text) > 2047) Then
             MsgBox("Manufacture Code range: 0 to 2047")
             txtMfgCode.SelectAll()
             e.Cancel = True
@@ -443,26 +443,25 @@ Partial Public Class frmConfig
     End Sub
 
     Private Sub btnDefault_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDefault.Click, btnDefault2.Click
-        Dim MyStream As FileStream = New FileStream("Default.cfg", FileMode.Open, FileAccess.Read)
-        Dim myBinaryFormat As BinaryFormatter = New BinaryFormatter()
-        Dim DataTemp As DataTable
+        Using MyStream As FileStream = New FileStream("Default.cfg", FileMode.Open, FileAccess.Read)
+            Dim myBinaryFormat As BinaryFormatter = New BinaryFormatter() With {.Binder = New CfgBinder}
+            Dim DataTemp As DataTable
 
-        CommuParam = CType(myBinaryFormat.Deserialize(MyStream), ParameterCOM)
-        inputData_J1939 = DirectCast(myBinaryFormat.Deserialize(MyStream), DataTable)
-        DataTemp = DirectCast(myBinaryFormat.Deserialize(MyStream), DataTable)
-        DataTemp = DirectCast(myBinaryFormat.Deserialize(MyStream), DataTable)
-        outputData_J1939 = DirectCast(myBinaryFormat.Deserialize(MyStream), DataTable)
+            CommuParam = CType(myBinaryFormat.Deserialize(MyStream), ParameterCOM)
+            inputData_J1939 = DirectCast(myBinaryFormat.Deserialize(MyStream), DataTable)
+            DataTemp = DirectCast(myBinaryFormat.Deserialize(MyStream), DataTable)
+            DataTemp = DirectCast(myBinaryFormat.Deserialize(MyStream), DataTable)
+            outputData_J1939 = DirectCast(myBinaryFormat.Deserialize(MyStream), DataTable)
 
-        CommuParam.RS485Baudrate = cmbRS485BaudRate.SelectedIndex
-        CommuParam.Parity = ParityComboBox.SelectedIndex
-        CommuParam.StopBit = cmbStopbits.SelectedIndex
-        CommuParam.CurrentAddr = CInt(Convert.ToString(txtCurrentModbusAddr.Text))
-        CommuParam.ComPort = PortNameTextBox.Text
-        CommuParam.RS485Mode = cmbCurrentModbusMode.SelectedIndex
+            CommuParam.RS485Baudrate = cmbRS485BaudRate.SelectedIndex
+            CommuParam.Parity = ParityComboBox.SelectedIndex
+            CommuParam.StopBit = cmbStopbits.SelectedIndex
+            CommuParam.CurrentAddr = CInt(Convert.ToString(txtCurrentModbusAddr.Text))
+            CommuParam.ComPort = PortNameTextBox.Text
+            CommuParam.RS485Mode = cmbCurrentModbusMode.SelectedIndex
 
-        Param2Form()
-
-        MyStream.Close()
+            Param2Form()
+        End Using
     End Sub
 
     Private Function GetIndex_Byte(ByVal MyArray() As Byte, ByVal value As Byte, ByVal count As Integer) As Integer

@@ -683,8 +683,11 @@ Partial Public Class frmConfig
                         Same_Uniq_ID_Input_Output_Table = True
                         TabMap.SelectedIndex = 1
 
-                        dgvOutputTable.Rows(i).Cells(2).Style.BackColor = Color.Yellow
-                        dgvInputTable.Rows(temp_index).Cells(2).Style.BackColor = Color.Yellow
+                        ' The views are in address order and the grids in
+                        ' their own, so each grid row is found by its table row.
+                        Dim inputRow As DataRow = view_inputs(temp_index).Row
+                        dgvOutputTable.Rows.Cast(Of DataGridViewRow).First(Function(r) TypeOf r.DataBoundItem Is DataRowView AndAlso CType(r.DataBoundItem, DataRowView).Row Is view_outputs(i).Row).Cells(2).Style.BackColor = Color.Yellow
+                        dgvInputTable.Rows.Cast(Of DataGridViewRow).First(Function(r) TypeOf r.DataBoundItem Is DataRowView AndAlso CType(r.DataBoundItem, DataRowView).Row Is inputRow).Cells(2).Style.BackColor = Color.Yellow
 
                     End If
 
@@ -2124,6 +2127,13 @@ Partial Public Class frmConfig
                                                                                                                                                                                                                 ' True while nothing of the list is pending.
                                                                                                                                                                                                                 Dim Last_Loop_time As Boolean = True
                                                                                                                                                                                                                 Dim Just_finish_clock_location_1 As Boolean = True
+                                                                                                                                                                                                                ' The same three kinds of state for
+                                                                                                                                                                                                                ' CANIDH13_outputs, set before the inputs loop
+                                                                                                                                                                                                                ' because its GoTo passes the outputs block: the
+                                                                                                                                                                                                                ' whole list is then pending, from entry 0.
+                                                                                                                                                                                                                Dim Abort_last_highbyte_index_output As Integer = -1
+                                                                                                                                                                                                                Dim Last_Loop_time_timeout As Boolean = True
+                                                                                                                                                                                                                Dim Just_finish_clock_location_timeout As Boolean = False
                                                                                                                                                                                                                 ' DataLength is the index of the last byte written,
                                                                                                                                                                                                                 ' so making it odd puts every two-byte CANIDH13
                                                                                                                                                                                                                 ' entry on an even index. Example: three PF_inputs
@@ -2190,13 +2200,12 @@ Partial Public Class frmConfig
                                                                                                                                                                                                                     DataLength = DataLength + 2 + (Count_CANIDH13_inputs - 1) * 2
 
                                                                                                                                                                                                                 End If
-                                                                                                                                                                                                                ' The same three kinds of state for
-                                                                                                                                                                                                                ' CANIDH13_outputs. This list is the last block of
+                                                                                                                                                                                                                ' Reaching the outputs block, the list is laid out
+                                                                                                                                                                                                                ' here: nothing of it stays pending unless the loop
+                                                                                                                                                                                                                ' below cuts it. This list is the last block of
                                                                                                                                                                                                                 ' the frame, so a full frame ends the loop with Exit
                                                                                                                                                                                                                 ' For instead of a GoTo.
-                                                                                                                                                                                                                Dim Abort_last_highbyte_index_output As Integer = -1
-                                                                                                                                                                                                                Dim Last_Loop_time_timeout As Boolean = True
-                                                                                                                                                                                                                Dim Just_finish_clock_location_timeout As Boolean = True
+                                                                                                                                                                                                                Just_finish_clock_location_timeout = True
                                                                                                                                                                                                                 If Count_CANIDH13_outputs > 0 Then
 
                                                                                                                                                                                                                     For Count_CANIDH13_temp = 0 To Count_CANIDH13_outputs - 1
@@ -2314,7 +2323,7 @@ TryTransmitPromgramandDefaultData25frame:
                                                                                                                                                                                                                         If Not Just_finish_clock_location_timeout AndAlso Count_CANIDH13_outputs > 0 Then
 
                                                                                                                                                                                                                             If Last_Loop_time_timeout = False Then
-                                                                                                                                                                                                                                transmitBuf(DataLength + 1) = (CANIDH13_inputs(Abort_last_highbyte_index_output) >> 8) And &HFF
+                                                                                                                                                                                                                                transmitBuf(DataLength + 1) = (CANIDH13_outputs(Abort_last_highbyte_index_output) >> 8) And &HFF
                                                                                                                                                                                                                                 DataLength = DataLength + 1
                                                                                                                                                                                                                             End If
 
@@ -2411,7 +2420,7 @@ TryTransmitPromgramandDefaultData26frame:
                                                                                                                                                                                                                                 If Not Just_finish_clock_location_timeout AndAlso Count_CANIDH13_outputs > 0 Then
 
                                                                                                                                                                                                                                     If Last_Loop_time_timeout = False Then
-                                                                                                                                                                                                                                        transmitBuf(DataLength + 1) = (CANIDH13_inputs(Abort_last_highbyte_index_output) >> 8) And &HFF
+                                                                                                                                                                                                                                        transmitBuf(DataLength + 1) = (CANIDH13_outputs(Abort_last_highbyte_index_output) >> 8) And &HFF
                                                                                                                                                                                                                                         DataLength = DataLength + 1
                                                                                                                                                                                                                                     End If
 
@@ -2506,7 +2515,7 @@ TryTransmitPromgramandDefaultData27frame:
                                                                                                                                                                                                                                         If Not Just_finish_clock_location_timeout AndAlso Count_CANIDH13_outputs > 0 Then
 
                                                                                                                                                                                                                                             If Last_Loop_time_timeout = False Then
-                                                                                                                                                                                                                                                transmitBuf(DataLength + 1) = (CANIDH13_inputs(Abort_last_highbyte_index_output) >> 8) And &HFF
+                                                                                                                                                                                                                                                transmitBuf(DataLength + 1) = (CANIDH13_outputs(Abort_last_highbyte_index_output) >> 8) And &HFF
                                                                                                                                                                                                                                                 DataLength = DataLength + 1
                                                                                                                                                                                                                                             End If
 

@@ -139,7 +139,7 @@ Partial Public Class frmConfig
                                 ' An address outside the mode's accepted range is replaced by the
                                 ' next free address after the row above. A typed 0 is never
                                 ' rewritten, in either branch.
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0)) Then
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
                                     If x <> 0 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
                                     End If
@@ -180,7 +180,7 @@ Partial Public Class frmConfig
                                     Exit Sub
                                 End Try
 
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0)) Then
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
                                     If x <> 0 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
                                     End If
@@ -216,7 +216,7 @@ Partial Public Class frmConfig
                                     Exit Sub
                                 End Try
 
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0)) Then
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
                                     If x <> 0 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
                                     End If
@@ -250,7 +250,7 @@ Partial Public Class frmConfig
                                 End Try
 
                                 ' Same range and overlap rules as for the last grid row.
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0)) Then
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
                                     If x <> 0 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
                                     End If
@@ -277,7 +277,7 @@ Partial Public Class frmConfig
                                     Exit Sub
                                 End Try
 
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0)) Then
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
                                     If x <> 0 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
                                     End If
@@ -306,7 +306,7 @@ Partial Public Class frmConfig
                                 End Try
 
 
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0)) Then
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
                                     If x <> 0 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
                                     End If
@@ -378,8 +378,8 @@ Partial Public Class frmConfig
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1786
                                     MsgBox("Length cannot be bigger than 1786")
                                 Else
-                                    If x Mod 2 <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x + 1
+                                    If x Mod 2 <> 0 OrElse x <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
@@ -472,8 +472,8 @@ Partial Public Class frmConfig
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be bigger than 8")
                                 Else
-                                    If x Mod 2 <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x + 1
+                                    If x Mod 2 <> 0 OrElse x <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
@@ -543,8 +543,8 @@ Partial Public Class frmConfig
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be bigger than 8")
                                 Else
-                                    If x Mod 2 <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x + 1
+                                    If x Mod 2 <> 0 OrElse x <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
@@ -614,8 +614,8 @@ Partial Public Class frmConfig
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1786
                                     MsgBox("Length cannot be bigger than 1786")
                                 Else
-                                    If x Mod 2 <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x + 1
+                                    If x Mod 2 <> 0 OrElse x <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
@@ -690,8 +690,8 @@ Partial Public Class frmConfig
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be bigger than 8")
                                 Else
-                                    If x Mod 2 <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x + 1
+                                    If x Mod 2 <> 0 OrElse x <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
@@ -749,8 +749,8 @@ Partial Public Class frmConfig
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be bigger than 8")
                                 Else
-                                    If x Mod 2 <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x + 1
+                                    If x Mod 2 <> 0 OrElse x <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
@@ -820,17 +820,17 @@ Partial Public Class frmConfig
                                 End Try
                                 If cmbCANMode.SelectedIndex <> 0 Then
                                     If e.ColumnIndex = 4 Then
-                                        If x < 0 OrElse x > 8 Then
+                                        If x < 1 OrElse x > 8 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 8")
                                         End If
                                     End If
                                 End If
-                                ' J1939 data position in column 5 accepts 0 to 1785 here; anything
+                                ' J1939 data position in column 5 accepts 1 to 1785 here; anything
                                 ' else becomes 1. 1785 is one below the 1786-byte length cap.
                                 If cmbCANMode.SelectedIndex = 0 Then
                                     If e.ColumnIndex = 5 Then
-                                        If x < 0 OrElse x > 1785 Then
+                                        If x < 1 OrElse x > 1785 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 1785")
                                         End If
@@ -882,11 +882,11 @@ Partial Public Class frmConfig
                                 Catch EX5 As Exception
                                     Exit Sub
                                 End Try
-                                ' CAN data position in column 4 accepts 0 to 8 here; anything else
+                                ' CAN data position in column 4 accepts 1 to 8 here; anything else
                                 ' becomes 1.
                                 If cmbCANMode.SelectedIndex <> 0 Then
                                     If e.ColumnIndex = 4 Then
-                                        If x < 0 OrElse x > 8 Then
+                                        If x < 1 OrElse x > 8 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 8")
                                         End If
@@ -894,7 +894,7 @@ Partial Public Class frmConfig
                                 End If
                                 If cmbCANMode.SelectedIndex = 0 Then
                                     If e.ColumnIndex = 5 Then
-                                        If x < 0 OrElse x > 1785 Then
+                                        If x < 1 OrElse x > 1785 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 1785")
                                         End If
@@ -946,11 +946,11 @@ Partial Public Class frmConfig
                                 Catch EX5 As Exception
                                     Exit Sub
                                 End Try
-                                ' CAN data position in column 4 accepts 0 to 8; anything else
+                                ' CAN data position in column 4 accepts 1 to 8; anything else
                                 ' becomes 1.
                                 If cmbCANMode.SelectedIndex <> 0 Then
                                     If e.ColumnIndex = 4 Then
-                                        If x < 0 OrElse x > 8 Then
+                                        If x < 1 OrElse x > 8 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 8")
                                         End If
@@ -958,7 +958,7 @@ Partial Public Class frmConfig
                                 End If
                                 If cmbCANMode.SelectedIndex = 0 Then
                                     If e.ColumnIndex = 5 Then
-                                        If x < 0 OrElse x > 1785 Then
+                                        If x < 1 OrElse x > 1785 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 1785")
                                         End If
@@ -1013,16 +1013,16 @@ Partial Public Class frmConfig
 
                             If cmbCANMode.SelectedIndex <> 0 Then
                                 If e.ColumnIndex = 4 Then
-                                    If x < 0 OrElse x > 8 Then
+                                    If x < 1 OrElse x > 8 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 8")
                                     End If
                                 End If
                             End If
-                            ' J1939 data position accepts 0 to 1785; anything else becomes 1.
+                            ' J1939 data position accepts 1 to 1785; anything else becomes 1.
                             If cmbCANMode.SelectedIndex = 0 Then
                                 If e.ColumnIndex = 5 Then
-                                    If x < 0 OrElse x > 1785 Then
+                                    If x < 1 OrElse x > 1785 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 1785")
                                     End If
@@ -1067,10 +1067,10 @@ Partial Public Class frmConfig
                             Catch EX5 As Exception
                                 Exit Sub
                             End Try
-                            ' CAN data position accepts 0 to 8; anything else becomes 1.
+                            ' CAN data position accepts 1 to 8; anything else becomes 1.
                             If cmbCANMode.SelectedIndex <> 0 Then
                                 If e.ColumnIndex = 4 Then
-                                    If x < 0 OrElse x > 8 Then
+                                    If x < 1 OrElse x > 8 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 8")
                                     End If
@@ -1078,7 +1078,7 @@ Partial Public Class frmConfig
                             End If
                             If cmbCANMode.SelectedIndex = 0 Then
                                 If e.ColumnIndex = 5 Then
-                                    If x < 0 OrElse x > 1785 Then
+                                    If x < 1 OrElse x > 1785 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 1785")
                                     End If
@@ -1122,10 +1122,10 @@ Partial Public Class frmConfig
                             Catch EX5 As Exception
                                 Exit Sub
                             End Try
-                            ' CAN data position accepts 0 to 8; anything else becomes 1.
+                            ' CAN data position accepts 1 to 8; anything else becomes 1.
                             If cmbCANMode.SelectedIndex <> 0 Then
                                 If e.ColumnIndex = 4 Then
-                                    If x < 0 OrElse x > 8 Then
+                                    If x < 1 OrElse x > 8 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 8")
                                     End If
@@ -1133,7 +1133,7 @@ Partial Public Class frmConfig
                             End If
                             If cmbCANMode.SelectedIndex = 0 Then
                                 If e.ColumnIndex = 5 Then
-                                    If x < 0 OrElse x > 1785 Then
+                                    If x < 1 OrElse x > 1785 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 1785")
                                     End If
@@ -1274,7 +1274,8 @@ Partial Public Class frmConfig
                         End If
                     ' Length in bytes is capped at 1786. Odd values are rounded up to even, and
                     ' zero or negative even values become 2. Math.Abs after the increment turns a
-                    ' negative odd length positive: -3 becomes -2, then 2.
+                    ' negative odd length positive: -3 becomes -2, then 2. -1 becomes 0, which is
+                    ' raised to 2, the least length.
                     Case 1
                         If d > 1786 Then
                             MsgBox("Length cannot be bigger than 1786")
@@ -1283,7 +1284,7 @@ Partial Public Class frmConfig
                             If d Mod 2 <> 0 Then
                                 MsgBox("Length must be positive Even Number")
                                 d += 1
-                                d = Math.Abs(d)
+                                d = Math.Max(Math.Abs(d), 2)
 
                             ElseIf d <= 0 Then
                                 MsgBox("Length must be positive Even Number")
@@ -1293,9 +1294,10 @@ Partial Public Class frmConfig
                         ' A row that still has no address, for example because the length was
                         ' typed first, gets the next free address. That is the row above's address
                         ' plus half its length, or plus 1 when that length is empty, which equals
-                        ' the default length 2 divided by two. The first row gets minrange.
+                        ' the default length 2 divided by two. The first row, and a row whose row
+                        ' above has no address either, gets minrange.
                         If inputData_J1939.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_J1939.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_J1939.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_J1939.Rows(e.RowIndex)(0) = CInt(inputData_J1939.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1335,7 +1337,7 @@ Partial Public Class frmConfig
                         End If
                         ' An empty address is filled from the row above, as for the length column.
                         If inputData_J1939.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_J1939.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_J1939.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_J1939.Rows(e.RowIndex)(0) = CInt(inputData_J1939.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1355,7 +1357,7 @@ Partial Public Class frmConfig
                             d = 253
                         End If
                         If inputData_J1939.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_J1939.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_J1939.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_J1939.Rows(e.RowIndex)(0) = CInt(inputData_J1939.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1373,7 +1375,7 @@ Partial Public Class frmConfig
                             d = 0
                         End If
                         If inputData_J1939.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_J1939.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_J1939.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_J1939.Rows(e.RowIndex)(0) = CInt(inputData_J1939.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1399,7 +1401,7 @@ Partial Public Class frmConfig
                             d = 1785
                         End If
                         If inputData_J1939.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_J1939.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_J1939.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_J1939.Rows(e.RowIndex)(0) = CInt(inputData_J1939.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1516,7 +1518,7 @@ Partial Public Class frmConfig
                             If d Mod 2 <> 0 Then
                                 MsgBox("Length must be positive Even Number")
                                 d += 1
-                                d = Math.Abs(d)
+                                d = Math.Max(Math.Abs(d), 2)
 
                             ElseIf d <= 0 Then
                                 MsgBox("Length must be positive Even Number")
@@ -1524,7 +1526,7 @@ Partial Public Class frmConfig
                             End If
                         End If
                         If inputData_CAN_11.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_CAN_11.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_CAN_11.Rows(e.RowIndex)(0) = CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1543,7 +1545,7 @@ Partial Public Class frmConfig
                             d = 2047
                         End If
                         If inputData_CAN_11.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_CAN_11.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_CAN_11.Rows(e.RowIndex)(0) = CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1561,7 +1563,7 @@ Partial Public Class frmConfig
                             d = 0
                         End If
                         If inputData_CAN_11.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_CAN_11.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_CAN_11.Rows(e.RowIndex)(0) = CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1587,7 +1589,7 @@ Partial Public Class frmConfig
                             d = 8
                         End If
                         If inputData_CAN_11.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_CAN_11.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_CAN_11.Rows(e.RowIndex)(0) = CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1700,7 +1702,7 @@ Partial Public Class frmConfig
                             If d Mod 2 <> 0 Then
                                 MsgBox("Length must be positive Even Number")
                                 d += 1
-                                d = Math.Abs(d)
+                                d = Math.Max(Math.Abs(d), 2)
 
                             ElseIf d <= 0 Then
                                 MsgBox("Length must be positive Even Number")
@@ -1708,7 +1710,7 @@ Partial Public Class frmConfig
                             End If
                         End If
                         If inputData_CAN_29.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_CAN_29.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_CAN_29.Rows(e.RowIndex)(0) = CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1727,7 +1729,7 @@ Partial Public Class frmConfig
                             d = 536870911
                         End If
                         If inputData_CAN_29.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_CAN_29.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_CAN_29.Rows(e.RowIndex)(0) = CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1745,7 +1747,7 @@ Partial Public Class frmConfig
                             d = 0
                         End If
                         If inputData_CAN_29.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_CAN_29.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_CAN_29.Rows(e.RowIndex)(0) = CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(0)) + 1
                                 Else
@@ -1770,7 +1772,7 @@ Partial Public Class frmConfig
                             d = 8
                         End If
                         If inputData_CAN_29.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_CAN_29.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
                                     inputData_CAN_29.Rows(e.RowIndex)(0) = CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(0)) + 1
                                 Else

@@ -68,6 +68,7 @@ Partial Public Class frmConfig
                 End If
             Else
                 MsgBox("no data")
+                Return
             End If
         Else
             Dim nextAddress As Integer
@@ -206,6 +207,7 @@ Partial Public Class frmConfig
                 End If
             Else
                 MsgBox("no data")
+                Return
             End If
         Else
             Dim nextAddress As Integer
@@ -285,9 +287,9 @@ Partial Public Class frmConfig
 
     Private Sub cmbModbusCurrentMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbCurrentModbusMode.SelectedIndexChanged
         If Me.cmbCurrentModbusMode.SelectedIndex = 0 Then
-            ' Values above 247 and zero are rejected for mode index 0. The text is reset to 247
-            ' and selected for editing.
-            If Convert.ToInt16(Me.txtCurrentModbusAddr.Text) > 247 OrElse Convert.ToInt16(Me.txtCurrentModbusAddr.Text) = 0 Then
+            ' Values above 247 and below 1, and text that is not a number, are rejected for mode
+            ' index 0. The text is reset to 247 and selected for editing.
+            If Val(Me.txtCurrentModbusAddr.Text) > 247 OrElse Val(Me.txtCurrentModbusAddr.Text) < 1 Then
                 MsgBox("Slave address range: 1 to 247")
                 Me.txtCurrentModbusAddr.Text = "247"
                 Me.txtCurrentModbusAddr.SelectAll()
@@ -367,8 +369,8 @@ Partial Public Class frmConfig
             Next
 
             ' The slave address range is checked only when switching to mode index 0. Out-of-range
-            ' text is reset to 247.
-            If Convert.ToInt16(Me.txtNewModbusAddr.Text) > 247 OrElse Convert.ToInt16(Me.txtNewModbusAddr.Text) = 0 Then
+            ' text, or text that is not a number, is reset to 247.
+            If Val(Me.txtNewModbusAddr.Text) > 247 OrElse Val(Me.txtNewModbusAddr.Text) < 1 Then
                 MsgBox("Slave address range: 1 to 247")
                 Me.txtNewModbusAddr.Text = "247"
                 Me.txtNewModbusAddr.SelectAll()

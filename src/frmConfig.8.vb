@@ -122,8 +122,8 @@ Partial Public Class frmConfig
                                 End Try
 
                                 ' Validity test per mode. Modbus accepts 40001 to 50000 except
-                                ' 49101. JBUS here rejects only 49100 and negatives.
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0)) Then
+                                ' 49101. JBUS rejects 49100, negatives and anything over 65535.
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0 OrElse tempAddress > 65535)) Then
                                     'not valid address to be imported
 
                                     If tempAddress <> 0 Then
@@ -173,7 +173,7 @@ Partial Public Class frmConfig
 
                                 ' Same per-mode validity test as above. An entry of 0 is left
                                 ' untouched.
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0)) Then
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0 OrElse tempAddress > 65535)) Then
                                     'not valid address to be imported
                                     If tempAddress <> 0 Then
                                         dgvOutputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
@@ -213,7 +213,7 @@ Partial Public Class frmConfig
 
                                 ' Same per-mode validity test. Non-zero invalid entries become the
                                 ' address right after the row above.
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0)) Then
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0 OrElse tempAddress > 65535)) Then
                                     'not valid address to be imported
                                     If tempAddress <> 0 Then
                                         dgvOutputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
@@ -262,7 +262,7 @@ Partial Public Class frmConfig
 
                                 ' An invalid non-zero address is replaced by the next free address
                                 ' after the row above.
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0)) Then
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0 OrElse tempAddress > 65535)) Then
                                     'not valid address to be imported
                                     If tempAddress <> 0 Then
                                         dgvOutputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
@@ -297,7 +297,7 @@ Partial Public Class frmConfig
                                     Exit Sub
                                 End Try
 
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0)) Then
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0 OrElse tempAddress > 65535)) Then
                                     'not valid address to be imported
                                     If tempAddress <> 0 Then
                                         dgvOutputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
@@ -329,7 +329,7 @@ Partial Public Class frmConfig
                                     Exit Sub
                                 End Try
 
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0)) Then
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (tempAddress < 40001 OrElse tempAddress > 50000 OrElse tempAddress = 49101)) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso (tempAddress = 49100 OrElse tempAddress < 0 OrElse tempAddress > 65535)) Then
                                     'not valid address to be imported
                                     If tempAddress <> 0 Then
                                         dgvOutputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
@@ -396,8 +396,8 @@ Partial Public Class frmConfig
 
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 0 + 1786
                                     MsgBox("Length cannot be over 1786")
-                                ElseIf temp Mod 2 <> 0 Then
-                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp + 1
+                                ElseIf temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                     MsgBox("Length must be even number")
                                 End If
                             End If
@@ -494,8 +494,8 @@ Partial Public Class frmConfig
 
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be over 8")
-                                ElseIf temp Mod 2 <> 0 Then
-                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp + 1
+                                ElseIf temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                     MsgBox("Length must be even number")
                                 End If
                             End If
@@ -566,8 +566,8 @@ Partial Public Class frmConfig
 
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be over 8")
-                                ElseIf temp Mod 2 <> 0 Then
-                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp + 1
+                                ElseIf temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                     MsgBox("Length must be even number")
                                 End If
                             End If
@@ -640,8 +640,8 @@ Partial Public Class frmConfig
 
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 0 + 1786
                                     MsgBox("Length cannot be over 1786")
-                                ElseIf temp Mod 2 <> 0 Then
-                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp + 1
+                                ElseIf temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                     MsgBox("Length must be even number")
                                 End If
                             End If
@@ -717,8 +717,8 @@ Partial Public Class frmConfig
 
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be over 8")
-                                ElseIf temp Mod 2 <> 0 Then
-                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp + 1
+                                ElseIf temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                     MsgBox("Length must be even number")
                                 End If
                             End If
@@ -779,8 +779,8 @@ Partial Public Class frmConfig
 
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be over 8")
-                                ElseIf temp Mod 2 <> 0 Then
-                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp + 1
+                                ElseIf temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                    dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                     MsgBox("Length must be even number")
                                 End If
                             End If
@@ -847,16 +847,16 @@ Partial Public Class frmConfig
                                 End Try
 
                                 If cmbCANMode.SelectedIndex <> 0 AndAlso e.ColumnIndex = 4 Then 'CAN BUS BYTE POSITION
-                                    If temp < 0 OrElse temp > 8 Then
+                                    If temp < 1 OrElse temp > 8 Then
                                         dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 8")
                                     End If
 
                                 End If
 
-                                ' A J1939 data position outside 0 to 1785 is replaced by 1785.
+                                ' A J1939 data position outside 1 to 1785 is replaced by 1785.
                                 If cmbCANMode.SelectedIndex = 0 AndAlso e.ColumnIndex = 6 Then 'J1939 BYTE POSITION
-                                    If temp < 0 OrElse temp > 1785 Then
+                                    If temp < 1 OrElse temp > 1785 Then
                                         dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1785
                                         MsgBox("Position is 1 to 1785")
                                     End If
@@ -917,9 +917,9 @@ Partial Public Class frmConfig
                                     Exit Sub
                                 End Try
 
-                                ' A CAN data position outside 0 to 8 is replaced by 1.
+                                ' A CAN data position outside 1 to 8 is replaced by 1.
                                 If cmbCANMode.SelectedIndex <> 0 AndAlso e.ColumnIndex = 4 Then 'CAN BUS BYTE POSITION
-                                    If temp < 0 OrElse temp > 8 Then
+                                    If temp < 1 OrElse temp > 8 Then
                                         dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 8")
                                     End If
@@ -927,7 +927,7 @@ Partial Public Class frmConfig
                                 End If
 
                                 If cmbCANMode.SelectedIndex = 0 AndAlso e.ColumnIndex = 6 Then 'J1939 BYTE POSITION
-                                    If temp < 0 OrElse temp > 1785 Then
+                                    If temp < 1 OrElse temp > 1785 Then
                                         dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1785
                                         MsgBox("Position is 1 to 1785")
                                     End If
@@ -985,9 +985,9 @@ Partial Public Class frmConfig
                                     Exit Sub
                                 End Try
 
-                                ' A CAN data position outside 0 to 8 is replaced by 1.
+                                ' A CAN data position outside 1 to 8 is replaced by 1.
                                 If cmbCANMode.SelectedIndex <> 0 AndAlso e.ColumnIndex = 4 Then 'CAN BUS BYTE POSITION
-                                    If temp < 0 OrElse temp > 8 Then
+                                    If temp < 1 OrElse temp > 8 Then
                                         dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 8")
                                     End If
@@ -995,7 +995,7 @@ Partial Public Class frmConfig
                                 End If
 
                                 If cmbCANMode.SelectedIndex = 0 AndAlso e.ColumnIndex = 6 Then 'J1939 BYTE POSITION
-                                    If temp < 0 OrElse temp > 1785 Then
+                                    If temp < 1 OrElse temp > 1785 Then
                                         dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1785
                                         MsgBox("Position is 1 to 1785")
                                     End If
@@ -1057,7 +1057,7 @@ Partial Public Class frmConfig
                             End Try
 
                             If cmbCANMode.SelectedIndex <> 0 AndAlso e.ColumnIndex = 4 Then 'CAN BUS BYTE POSITION
-                                If temp < 0 OrElse temp > 8 Then
+                                If temp < 1 OrElse temp > 8 Then
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                     MsgBox("Position is 1 to 8")
                                 End If
@@ -1065,8 +1065,8 @@ Partial Public Class frmConfig
                             End If
 
                             If cmbCANMode.SelectedIndex = 0 AndAlso e.ColumnIndex = 6 Then 'J1939 BYTE POSITION
-                                ' A data position outside 0 to 1785 becomes 1785.
-                                If temp < 0 OrElse temp > 1785 Then
+                                ' A data position outside 1 to 1785 becomes 1785.
+                                If temp < 1 OrElse temp > 1785 Then
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1785
                                     MsgBox("Position is 1 to 1785")
                                 End If
@@ -1124,7 +1124,7 @@ Partial Public Class frmConfig
                             End Try
 
                             If cmbCANMode.SelectedIndex <> 0 AndAlso e.ColumnIndex = 4 Then 'CAN BUS BYTE POSITION
-                                If temp < 0 OrElse temp > 8 Then
+                                If temp < 1 OrElse temp > 8 Then
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                     MsgBox("Position is 1 to 8")
                                 End If
@@ -1132,7 +1132,7 @@ Partial Public Class frmConfig
                             End If
 
                             If cmbCANMode.SelectedIndex = 0 AndAlso e.ColumnIndex = 6 Then 'J1939 BYTE POSITION
-                                If temp < 0 OrElse temp > 1785 Then
+                                If temp < 1 OrElse temp > 1785 Then
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1785
                                     MsgBox("Position is 1 to 1785")
                                 End If
@@ -1189,7 +1189,7 @@ Partial Public Class frmConfig
                             End Try
 
                             If cmbCANMode.SelectedIndex <> 0 AndAlso e.ColumnIndex = 4 Then 'CAN BUS BYTE POSITION
-                                If temp < 0 OrElse temp > 8 Then
+                                If temp < 1 OrElse temp > 8 Then
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                     MsgBox("Position is 1 to 8")
                                 End If
@@ -1197,7 +1197,7 @@ Partial Public Class frmConfig
                             End If
 
                             If cmbCANMode.SelectedIndex = 0 AndAlso e.ColumnIndex = 6 Then 'J1939 BYTE POSITION
-                                If temp < 0 OrElse temp > 1785 Then
+                                If temp < 1 OrElse temp > 1785 Then
                                     dgvOutputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1785
                                     MsgBox("Position is 1 to 1785")
                                 End If
@@ -1357,6 +1357,7 @@ Partial Public Class frmConfig
                         ' Length rules: capped at 1786, odd values go up by one and lose their
                         ' sign, and zero or negative even values become 2. The odd test comes
                         ' before the sign test, so -5 becomes -4 and then 4, while -4 becomes 2.
+                        ' -1 becomes 0, which is raised to 2, the least length.
                         If lastAddress > 0 + 1786 Then
                             MsgBox("Length cannot be over 1786")
                             lastAddress = 0 + 1786
@@ -1364,7 +1365,7 @@ Partial Public Class frmConfig
                         ElseIf lastAddress Mod 2 <> 0 Then
                             MsgBox("Length must be positive Even Number")
                             lastAddress = lastAddress + 1
-                            lastAddress = Abs(lastAddress)
+                            lastAddress = Math.Max(Abs(lastAddress), 2)
                         ElseIf lastAddress <= 0 Then
                             MsgBox("Length must be positive Even Number")
                             lastAddress = 2
@@ -1376,7 +1377,7 @@ Partial Public Class frmConfig
                         ' from the row above, so a value is never left without an address.
                         If Not outputData_J1939.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
 
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_J1939.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_J1939.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     ' If the row above has no Int32 length, the address advances
                                     ' by one register. Example: row above at 40010 with no length
@@ -1390,7 +1391,8 @@ Partial Public Class frmConfig
                                 End If
 
                             Else
-                                ' The first row has nothing above it, so it takes the mode's start
+                                ' The first row has nothing above it, and a row whose row above has no
+                                ' address has no address to follow, so it takes the mode's start
                                 ' address: 40001 for Modbus, 0 for JBUS.
                                 outputData_J1939.Rows(e.RowIndex).Item(0) = defaultStartAddress
                             End If
@@ -1430,7 +1432,7 @@ Partial Public Class frmConfig
 
                         ' e.rowindex but not e.rowIndex -1 
                         If Not outputData_J1939.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_J1939.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_J1939.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_J1939.Rows(e.RowIndex).Item(0) = CInt(outputData_J1939.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1459,7 +1461,7 @@ Partial Public Class frmConfig
                         End If
 
                         If Not outputData_J1939.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_J1939.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_J1939.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_J1939.Rows(e.RowIndex).Item(0) = CInt(outputData_J1939.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1482,7 +1484,7 @@ Partial Public Class frmConfig
                         End If
 
                         If Not outputData_J1939.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_J1939.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_J1939.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_J1939.Rows(e.RowIndex).Item(0) = CInt(outputData_J1939.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1505,7 +1507,7 @@ Partial Public Class frmConfig
                         End If
 
                         If Not outputData_J1939.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_J1939.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_J1939.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_J1939.Rows(e.RowIndex).Item(0) = CInt(outputData_J1939.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1536,7 +1538,7 @@ Partial Public Class frmConfig
 
                         If Not outputData_J1939.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
 
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_J1939.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_J1939.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_J1939.Rows(e.RowIndex).Item(0) = CInt(outputData_J1939.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1653,7 +1655,7 @@ Partial Public Class frmConfig
                         ElseIf lastAddress Mod 2 <> 0 Then
                             MsgBox("Length must be positive Even Number")
                             lastAddress = lastAddress + 1
-                            lastAddress = Abs(lastAddress)
+                            lastAddress = Math.Max(Abs(lastAddress), 2)
                         ElseIf lastAddress <= 0 Then
                             MsgBox("Length must be positive Even Number")
                             lastAddress = 2
@@ -1662,7 +1664,7 @@ Partial Public Class frmConfig
                         ' Give an address-less row an address derived from the row above before
                         ' storing the value.
                         If Not outputData_CAN_11.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_CAN_11.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_CAN_11.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_CAN_11.Rows(e.RowIndex).Item(0) = CInt(outputData_CAN_11.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1688,7 +1690,7 @@ Partial Public Class frmConfig
 
 
                         If Not outputData_CAN_11.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_CAN_11.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_CAN_11.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_CAN_11.Rows(e.RowIndex).Item(0) = CInt(outputData_CAN_11.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1711,7 +1713,7 @@ Partial Public Class frmConfig
                         End If
 
                         If Not outputData_CAN_11.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_CAN_11.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_CAN_11.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_CAN_11.Rows(e.RowIndex).Item(0) = CInt(outputData_CAN_11.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1740,7 +1742,7 @@ Partial Public Class frmConfig
 
 
                         If Not outputData_CAN_11.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_CAN_11.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_CAN_11.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_CAN_11.Rows(e.RowIndex).Item(0) = CInt(outputData_CAN_11.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1856,14 +1858,14 @@ Partial Public Class frmConfig
                         ElseIf lastAddress Mod 2 <> 0 Then
                             MsgBox("Length must be positive Even Number")
                             lastAddress = lastAddress + 1
-                            lastAddress = Abs(lastAddress)
+                            lastAddress = Math.Max(Abs(lastAddress), 2)
                         ElseIf lastAddress <= 0 Then
                             MsgBox("Length must be positive Even Number")
                             lastAddress = 2
                         End If
 
                         If Not outputData_CAN_29.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_CAN_29.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_CAN_29.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_CAN_29.Rows(e.RowIndex).Item(0) = CInt(outputData_CAN_29.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1890,7 +1892,7 @@ Partial Public Class frmConfig
 
 
                         If Not outputData_CAN_29.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_CAN_29.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_CAN_29.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_CAN_29.Rows(e.RowIndex).Item(0) = CInt(outputData_CAN_29.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1913,7 +1915,7 @@ Partial Public Class frmConfig
                         End If
 
                         If Not outputData_CAN_29.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_CAN_29.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_CAN_29.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_CAN_29.Rows(e.RowIndex).Item(0) = CInt(outputData_CAN_29.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else
@@ -1945,7 +1947,7 @@ Partial Public Class frmConfig
 
                         ' Ensure the row has an address before storing the position.
                         If Not outputData_CAN_29.Rows(e.RowIndex).Item(0).GetType() Is GetType(System.Int32) Then
-                            If e.RowIndex > 0 Then
+                            If e.RowIndex > 0 AndAlso outputData_CAN_29.Rows(e.RowIndex - 1).Item(0).GetType() Is GetType(System.Int32) Then
                                 If Not outputData_CAN_29.Rows(e.RowIndex - 1).Item(1).GetType() Is GetType(System.Int32) Then
                                     outputData_CAN_29.Rows(e.RowIndex).Item(0) = CInt(outputData_CAN_29.Rows(e.RowIndex - 1).Item(0)) + 1
                                 Else

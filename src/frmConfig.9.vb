@@ -160,6 +160,9 @@ Partial Public Class frmConfig
         figd.Filter = "Config File(*.cfg)|*.cfg"
         figd.FilterIndex = 0
         If figd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            ' The form's values are taken before the file is opened, so that a value that
+            ' does not convert leaves no file behind.
+            Form2Param()
             FileNams = figd.FileName
 
             outStrm = figd.OpenFile
@@ -167,7 +170,6 @@ Partial Public Class frmConfig
             'next, write objects to disk with the serialize method of
             'BinaryFormatter, then close stream
 
-            Form2Param()
             formatter.Serialize(outStrm, CommuParam)
 
             formatter.Serialize(outStrm, inputData_J1939)
@@ -366,25 +368,25 @@ Partial Public Class frmConfig
             FileNams = fild.FileName
 
             inStrm = fild.OpenFile
+            Using inStrm
+
+                formatter = New BinaryFormatter() With {.Binder = New CfgBinder}
+                'next, read objects from disk with the deserialize method of
+                'BinaryFormatter, reading only the types that Save writes
+                CommuParam = formatter.Deserialize(inStrm)
+                inputData_J1939 = formatter.Deserialize(inStrm)
+
+                inputData_CAN_11 = formatter.Deserialize(inStrm)
+                inputData_CAN_29 = formatter.Deserialize(inStrm)
+                outputData_J1939 = formatter.Deserialize(inStrm)
 
 
-            formatter = New BinaryFormatter()
-            'next, read objects from disk with the deserialize method of
-            'BinaryFormatter, then close stream
-            CommuParam = formatter.Deserialize(inStrm)
-            inputData_J1939 = formatter.Deserialize(inStrm)
+                outputData_CAN_11 = formatter.Deserialize(inStrm)
+                outputData_CAN_29 = formatter.Deserialize(inStrm)
 
-            inputData_CAN_11 = formatter.Deserialize(inStrm)
-            inputData_CAN_29 = formatter.Deserialize(inStrm)
-            outputData_J1939 = formatter.Deserialize(inStrm)
-
-
-            outputData_CAN_11 = formatter.Deserialize(inStrm)
-            outputData_CAN_29 = formatter.Deserialize(inStrm)
-
-            'Param to form
-            Param2Form()
-            inStrm.Close()
+                'Param to form
+                Param2Form()
+            End Using
         End If
     End Sub
 
@@ -394,11 +396,13 @@ Partial Public Class frmConfig
             'show save as dialog
             SaveASToolStripMenuItem_Click(sender, e)
         Else
+            ' The form's values are taken before the file is emptied, so that a value that
+            ' does not convert leaves the file as it was.
+            Form2Param()
             Dim outStrm As New IO.FileStream(FileNams, FileMode.Create, FileAccess.Write)
             Dim formatter As New BinaryFormatter
             'dump objects to disk
 
-            Form2Param()
             formatter.Serialize(outStrm, CommuParam)
 
             formatter.Serialize(outStrm, inputData_J1939)
