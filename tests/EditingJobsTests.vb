@@ -10,6 +10,7 @@ Public Class EditingJobsTests
             Dim answers = FormHarness.Answering(
                 Sub()
                     Assert.False(h.Enter("txtName5", "1G"))
+                    Assert.False(h.Enter("txtName5", "A5 "))
                     Assert.False(h.Enter("txtFunctionInstance", "32"))
                     Assert.True(h.Enter("txtName5", "0"))
                     Assert.True(h.Enter("txtName8", "E5"))
@@ -34,7 +35,7 @@ Public Class EditingJobsTests
             CType(h.Item("chkArbitaryAddrCapable"), CheckBox).Checked = False
             Assert.Equal("69", h.Text("txtName8"))
             Assert.Equal("8B", h.Text("txtName5"))
-            Assert.Equal({"You must type HEX byte", "Function Instance range: 0 to 31"}, answers)
+            Assert.Equal({"You must type HEX byte", "You must type HEX byte", "Function Instance range: 0 to 31"}, answers)
         End Using
     End Sub
 
@@ -46,6 +47,8 @@ Public Class EditingJobsTests
                     Assert.False(h.Enter("PortNameTextBox", "COMX"))
                     Assert.True(h.Enter("PortNameTextBox", "com12"))
                     Assert.False(h.Enter("txtCurrentModbusAddr", "250"))
+                    Assert.False(h.Enter("txtCurrentModbusAddr", "123456"))
+                    Assert.False(h.Enter("txtFuction", "1234567"))
                     Assert.False(h.Enter("txtNewModbusAddr", "0"))
                     Assert.False(h.Enter("txtJ1939Address", "254"))
                     Assert.True(h.Enter("txtJ1939Address", "253"))
@@ -56,6 +59,7 @@ Public Class EditingJobsTests
                     Assert.True(h.Enter("txtNewModbusAddr", "1"))
                 End Sub)
             Assert.Equal({"You must type in ""COM1-999""", "Slave address range: 1 to 247", "Slave address range: 1 to 247",
+                          "Function range: 0 to 255", "Slave address range: 1 to 247",
                           "J1939 address range: 0 to 253", "Slave address range: 1 to 255"}, answers)
         End Using
     End Sub
@@ -97,11 +101,17 @@ Public Class EditingJobsTests
             Assert.Equal(before, names.Select(Function(n) CInt(h.Table(n).Rows(0)(0))))
             Assert.Equal({"Slave address range: 1 to 247"}, answers)
             Assert.Equal("247", h.Text("txtNewModbusAddr"))
+            h.Choose("cmbNewModbusMode", 1)
+            h.Item("txtNewModbusAddr").Text = "-5"
+            Assert.Equal({"Slave address range: 1 to 247"}, FormHarness.Answering(Sub() h.Choose("cmbNewModbusMode", 0)))
+            Assert.Equal("247", h.Text("txtNewModbusAddr"))
 
-            h.Choose("cmbCurrentModbusMode", 1)
-            h.Item("txtCurrentModbusAddr").Text = "251"
-            Assert.Equal({"Slave address range: 1 to 247"}, FormHarness.Answering(Sub() h.Choose("cmbCurrentModbusMode", 0)))
-            Assert.Equal("247", h.Text("txtCurrentModbusAddr"))
+            For Each address In {"251", ""}
+                h.Choose("cmbCurrentModbusMode", 1)
+                h.Item("txtCurrentModbusAddr").Text = address
+                Assert.Equal({"Slave address range: 1 to 247"}, FormHarness.Answering(Sub() h.Choose("cmbCurrentModbusMode", 0)))
+                Assert.Equal("247", h.Text("txtCurrentModbusAddr"))
+            Next
         End Using
     End Sub
 

@@ -29,6 +29,19 @@ Public Class FileJobsTests
     End Sub
 
     <Fact>
+    Public Sub Start_WithNoLastSession_ShowsTheBuiltValuesAndClosingWritesThem()
+        Using h As New FormHarness(Sub() File.Delete("Garneza_Cur.cfg"))
+            Assert.True(CBool(h.Item("LoadDone")))
+            Assert.Equal("COM2", h.Text("PortNameTextBox"))
+            Assert.Equal(30023, h.Table("inputData_J1939").Rows(0)(0))
+            h.Form.Close()
+            Dim parts = FormHarness.ReadCfg(Path.Combine(h.Folder, "Garneza_Cur.cfg"))
+            Assert.Equal("COM2", CType(parts(0), ParameterCOM).ComPort)
+            Assert.Equal(30023, CType(parts(1), DataTable).Rows(0)(0))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Closing_WritesTheWindowBack()
         Using h As New FormHarness()
             h.Item("txtCurrentModbusAddr").Text = "33"
@@ -51,8 +64,34 @@ Public Class FileJobsTests
             h.Item("txtJ1939Address").Text = "44"
             h.Click("SaveToolStripMenuItem")
             h.Item("txtJ1939Address").Text = "55"
+            ' A menu click leaves a NAME byte unchecked: Save stops on it and keeps the file.
+            h.Item("txtName1").Text = "zz"
+            Assert.Throws(Of FormatException)(Sub() h.Click("SaveToolStripMenuItem"))
             FormHarness.Answering(Sub() h.Click("OpenToolStripMenuItem"), FormHarness.FileAnswer(saved))
             Assert.Equal("44", h.Text("txtJ1939Address"))
+        End Using
+    End Sub
+
+    ''' <summary>A type that the program never writes into a .cfg file; notes when one is made.</summary>
+    <Serializable>
+    Public Class Foreign
+        Public Shared Made As Boolean
+
+        <Runtime.Serialization.OnDeserialized>
+        Private Sub Noted(context As Runtime.Serialization.StreamingContext)
+            Made = True
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub Open_MakesNoObjectOfATypeThatSaveDoesNotWrite()
+        Using h As New FormHarness()
+            Dim other = Path.Combine(h.Folder, "other.cfg")
+            FormHarness.WriteCfg(other, {New Foreign})
+            Foreign.Made = False
+            Assert.ThrowsAny(Of Exception)(Sub() FormHarness.Answering(Sub() h.Click("OpenToolStripMenuItem"), FormHarness.FileAnswer(other)))
+            Assert.False(Foreign.Made)
+            Assert.Equal("COM2", h.Text("PortNameTextBox"))
         End Using
     End Sub
 

@@ -119,6 +119,15 @@ Public Class RegisterMapTests
             ' Below the next row's 40024.
             Assert.Equal(40023, h.Table("outputData_CAN_11").Rows(0)(0))
             Assert.Equal(8, h.Table("outputData_CAN_29").Rows(0)(1))
+
+            ' A length typed in a row with no address, under a row with none either: the row
+            ' takes the first address of the mode.
+            h.Choose("cmbCANMode", 0)
+            j1939In.Rows(0)(0) = DBNull.Value
+            j1939In.Rows(1)(0) = DBNull.Value
+            h.Edit("dgvInputTable", 1, 1, "6")
+            Assert.Equal(30001, j1939In.Rows(1)(0))
+            Assert.Equal(6, j1939In.Rows(1)(1))
         End Using
     End Sub
 

@@ -104,6 +104,29 @@ Public Class SerialJobsTests
     End Sub
 
     <Fact>
+    Public Sub ProgramConfig_SendsTheOutputIdsAfterInputIdsThatFillFrame25()
+        Using h As New FormHarness(), gateway As New GatewayStandIn(Environment.CurrentDirectory, 1, "modbus")
+            h.Connect("COM5")
+            h.Choose("cmbCANMode", 2)
+            ' 1006 input IDs that differ only in their high 13 bits: from byte 36 of frame 25, two
+            ' bytes each, the last ends on byte 2047. The two output IDs must then open frame 26.
+            Dim inputs = h.Table("inputData_CAN_29")
+            inputs.Rows.Clear()
+            For k = 0 To 1005
+                inputs.Rows.Add(30001 + k, 2, k << 16, 100, 1)
+            Next
+            h.Table("outputData_CAN_29").Rows(0)(2) = &H1000 << 16
+            h.Table("outputData_CAN_29").Rows(1)(2) = &H1001 << 16
+
+            Assert.Equal({"Success!"}, FormHarness.Answering(Sub() h.Click("btnProgram")))
+
+            Dim frames = File.ReadAllBytes(Path.Combine(h.Folder, "frames.bin"))
+            Assert.Equal(New Byte() {&HEC, 3, &HED, 3}, frames.Skip(25 * 2048 + 2044).Take(4).ToArray())
+            Assert.Equal(New Byte() {0, &H10, 1, &H10}, frames.Skip(26 * 2048).Take(4).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ProgramConfig_WithNoGatewayAnswering_SaysTheCommandFailed()
         Using h As New FormHarness(), gateway As New GatewayStandIn(Environment.CurrentDirectory, 7, "modbus")
             h.Connect("COM5")
