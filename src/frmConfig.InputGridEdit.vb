@@ -15,23 +15,23 @@ Partial Public Class frmConfig
     ''' </summary>
     Private Sub dgvInputTable_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvInputTable.CellEndEdit
 
-        Dim d, d2, j As Integer
-        ' minrange is the lowest address the protocol mode accepts: 30001 for Modbus (index 0) and
-        ' 0 for JBUS. It is also the fallback address for a first row, or when the row above has
-        ' no address.
-        Dim minrange As Integer = IIf(cmbNewModbusMode.SelectedIndex = 0, 30001, 0)
+        Dim lastAddress, lastLength, nextAddress As Integer
+        ' defaultStartAddress is the lowest address the protocol mode accepts: 30001 for Modbus
+        ' (index 0) and 0 for JBUS. It is also the fallback address for a first row, or when the
+        ' row above has no address.
+        Dim defaultStartAddress As Integer = IIf(cmbNewModbusMode.SelectedIndex = 0, 30001, 0)
         ' Reading from the DataTable fails when the cell is empty, because Convert.ToInt32 rejects
         ' DBNull. It also fails when the grid row has no DataTable row yet. All such cases go to
         ' the Catch block, which always exits, so the Select further down only ever sees a value
         ' that converted.
         Try
             If cmbCANMode.SelectedIndex = 0 Then
-                d = Convert.ToInt32(inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex))
+                lastAddress = Convert.ToInt32(inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex))
 
             ElseIf cmbCANMode.SelectedIndex = 1 Then
-                d = Convert.ToInt32(inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex))
+                lastAddress = Convert.ToInt32(inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex))
             Else
-                d = Convert.ToInt32(inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex))
+                lastAddress = Convert.ToInt32(inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex))
             End If
         Catch ex As Exception
             ' Empty-cell and new-row handling. Column 0 is the address, columns 1 and 2 are length
@@ -41,12 +41,12 @@ Partial Public Class frmConfig
                 ' reset to the mode's lowest allowed value.
                 If e.RowIndex = 0 Then
                     Dim rowcount As Integer = dgvInputTable.Rows.Count
-                    Dim xnewvalue As Integer
+                    Dim tempaddress As Integer
                     Try
                         ' This reads from the grid rather than the DataTable, because the
                         ' DataTable value did not convert. If the grid value does not convert
                         ' either, nothing is corrected.
-                        xnewvalue = CInt(dgvInputTable.Rows(0).Cells(0).Value)
+                        tempaddress = CInt(dgvInputTable.Rows(0).Cells(0).Value)
                     Catch ex3 As Exception
                         Exit Sub
                     End Try
@@ -54,14 +54,14 @@ Partial Public Class frmConfig
                     If cmbNewModbusMode.SelectedIndex = 0 Then
                         ' Modbus input registers run from 30001 to 40000, excluding 39101 to
                         ' 39199. Example: 39150 is rejected and becomes 30001.
-                        If xnewvalue < 30001 OrElse xnewvalue > 40000 OrElse (xnewvalue >= 39101 AndAlso xnewvalue <= 39199) Then
+                        If tempaddress < 30001 OrElse tempaddress > 40000 OrElse (tempaddress >= 39101 AndAlso tempaddress <= 39199) Then
                             MsgBox("Modbus Input Registers address must be 30001 to 40000 but not 39101 to 39199")
                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 30001
                         End If
                     Else
                         ' JBUS accepts 0 to 65535, excluding 39100 to 39198. A rejected value
                         ' becomes 0.
-                        If xnewvalue = 39100 OrElse xnewvalue < 0 OrElse xnewvalue > 65535 OrElse xnewvalue >= 39100 AndAlso xnewvalue <= 39198 Then
+                        If tempaddress = 39100 OrElse tempaddress < 0 OrElse tempaddress > 65535 OrElse tempaddress >= 39100 AndAlso tempaddress <= 39198 Then
                             MsgBox("JBUS Input Registers address Cannot be 39100 to 39198, and cannot be minus or over 65535")
                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 0
                         End If
@@ -70,18 +70,18 @@ Partial Public Class frmConfig
                     ' The next free address is the row above's address plus half its length.
                     ' Length counts bytes and each input register holds two. Example: a row above
                     ' at 30001 with length 8 gives 30005. If the row above has no readable
-                    ' address, minrange is used. If its length is not an Integer, 2 is used, which
-                    ' is one register.
+                    ' address, defaultStartAddress is used. If its length is not an Integer, 2 is
+                    ' used, which is one register.
                     Try
                         If cmbCANMode.SelectedIndex = 0 Then
-                            d = Convert.ToInt32(inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex))
+                            lastAddress = Convert.ToInt32(inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex))
                         ElseIf cmbCANMode.SelectedIndex = 1 Then
-                            d = Convert.ToInt32(inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex))
+                            lastAddress = Convert.ToInt32(inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex))
                         Else
-                            d = Convert.ToInt32(inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex))
+                            lastAddress = Convert.ToInt32(inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex))
                         End If
                     Catch ex4 As Exception
-                        d = minrange
+                        lastAddress = defaultStartAddress
                     End Try
 
                     If cmbCANMode.SelectedIndex = 0 Then
@@ -89,21 +89,21 @@ Partial Public Class frmConfig
                         ' empty cell holds DBNull, which is not an Integer, so an empty length
                         ' counts as 2 bytes.
                         If inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType Is GetType(Integer) Then
-                            d2 = Convert.ToInt32(inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1))
+                            lastLength = Convert.ToInt32(inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1))
                         Else
-                            d2 = 2
+                            lastLength = 2
                         End If
                     ElseIf cmbCANMode.SelectedIndex = 1 Then
                         If inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType Is GetType(Integer) Then
-                            d2 = Convert.ToInt32(inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1))
+                            lastLength = Convert.ToInt32(inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1))
                         Else
-                            d2 = 2
+                            lastLength = 2
                         End If
                     Else
                         If inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType Is GetType(Integer) Then
-                            d2 = Convert.ToInt32(inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1))
+                            lastLength = Convert.ToInt32(inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1))
                         Else
-                            d2 = 2
+                            lastLength = 2
                         End If
                     End If
 
@@ -120,18 +120,18 @@ Partial Public Class frmConfig
                                 ' stays blank.
                                 While i <= dgvInputTable.Columns.Count - 1
                                     If inputData_J1939.Rows(e.RowIndex).Item(i).GetType Is GetType(Integer) Then
-                                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                                         Exit While
                                     End If
                                     i += 1
                                 End While
                             Else 'updating the last row
-                                Dim x As Integer
+                                Dim temp As Integer
                                 Try
                                     ' This reads the typed address from the grid, since the row
                                     ' has no DataTable row. Text that is not a number leaves the
                                     ' cell as it is.
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                                 Catch EX5 As Exception
                                     Exit Sub
                                 End Try
@@ -139,21 +139,21 @@ Partial Public Class frmConfig
                                 ' An address outside the mode's accepted range is replaced by the
                                 ' next free address after the row above. A typed 0 is never
                                 ' rewritten, in either branch.
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
-                                    If x <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (temp < 30001 OrElse temp > 40000 OrElse (temp >= 39101 AndAlso temp <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((temp >= 39100 AndAlso temp <= 39198) OrElse temp < 0 OrElse temp > 65535)) Then
+                                    If temp <> 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                     End If
                                 Else
-                                    If x <> 0 Then
+                                    If temp <> 0 Then
                                         ' An in-range address is kept only if it does not fall
                                         ' inside the row above's registers. Example: with the row
                                         ' above at 30001 and length 4, 30003 is the smallest value
                                         ' accepted.
-                                        If x >= d + d2 \ 2 Then
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = x
+                                        If temp >= lastAddress + lastLength \ 2 Then
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = temp
                                         Else
                                             MsgBox("Modbus/Jbus Input registers address is too small")
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                         End If
 
                                     End If
@@ -167,30 +167,30 @@ Partial Public Class frmConfig
                                 i = 1
                                 While i <= dgvInputTable.Columns.Count - 1
                                     If inputData_CAN_11.Rows(e.RowIndex).Item(i).GetType Is GetType(Integer) Then
-                                        inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                        inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                                         Exit While
                                     End If
                                     i += 1
                                 End While
                             Else 'updating the last row
-                                Dim x As Integer
+                                Dim temp As Integer
                                 Try
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                                 Catch EX5 As Exception
                                     Exit Sub
                                 End Try
 
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
-                                    If x <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (temp < 30001 OrElse temp > 40000 OrElse (temp >= 39101 AndAlso temp <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((temp >= 39100 AndAlso temp <= 39198) OrElse temp < 0 OrElse temp > 65535)) Then
+                                    If temp <> 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                     End If
                                 Else
-                                    If x <> 0 Then
-                                        If x >= d + d2 \ 2 Then
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = x
+                                    If temp <> 0 Then
+                                        If temp >= lastAddress + lastLength \ 2 Then
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = temp
                                         Else
                                             MsgBox("Modbus/Jbus Input registers address is too small")
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                         End If
                                     End If
                                 End If
@@ -203,30 +203,30 @@ Partial Public Class frmConfig
                                 i = 1
                                 While i <= dgvInputTable.Columns.Count - 1
                                     If inputData_CAN_29.Rows(e.RowIndex).Item(i).GetType Is GetType(Integer) Then
-                                        inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                        inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                                         Exit While
                                     End If
                                     i += 1
                                 End While
                             Else 'updating the last row
-                                Dim x As Integer
+                                Dim temp As Integer
                                 Try
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                                 Catch EX5 As Exception
                                     Exit Sub
                                 End Try
 
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
-                                    If x <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (temp < 30001 OrElse temp > 40000 OrElse (temp >= 39101 AndAlso temp <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((temp >= 39100 AndAlso temp <= 39198) OrElse temp < 0 OrElse temp > 65535)) Then
+                                    If temp <> 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                     End If
                                 Else
-                                    If x <> 0 Then
-                                        If x >= d + d2 \ 2 Then
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = x
+                                    If temp <> 0 Then
+                                        If temp >= lastAddress + lastLength \ 2 Then
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = temp
                                         Else
                                             MsgBox("Modbus/Jbus Input registers address is too small")
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                         End If
                                     End If
                                 End If
@@ -240,27 +240,27 @@ Partial Public Class frmConfig
                         If cmbCANMode.SelectedIndex = 0 Then
 
                             If e.RowIndex < inputData_J1939.Rows.Count Then
-                                inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                             Else 'updating the last row
-                                Dim x As Integer
+                                Dim temp As Integer
                                 Try
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                                 Catch EX5 As Exception
                                     Exit Sub
                                 End Try
 
                                 ' Same range and overlap rules as for the last grid row.
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
-                                    If x <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (temp < 30001 OrElse temp > 40000 OrElse (temp >= 39101 AndAlso temp <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((temp >= 39100 AndAlso temp <= 39198) OrElse temp < 0 OrElse temp > 65535)) Then
+                                    If temp <> 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                     End If
                                 Else
-                                    If x <> 0 Then
-                                        If x >= d + d2 \ 2 Then
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = x
+                                    If temp <> 0 Then
+                                        If temp >= lastAddress + lastLength \ 2 Then
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = temp
                                         Else
                                             MsgBox("Modbus/Jbus Input registers address is too small")
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                         End If
                                     End If
                                 End If
@@ -268,26 +268,26 @@ Partial Public Class frmConfig
                         ElseIf cmbCANMode.SelectedIndex = 1 Then
 
                             If e.RowIndex < inputData_CAN_11.Rows.Count Then
-                                inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                             Else 'updating the last row
-                                Dim x As Integer
+                                Dim temp As Integer
                                 Try
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                                 Catch EX5 As Exception
                                     Exit Sub
                                 End Try
 
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
-                                    If x <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (temp < 30001 OrElse temp > 40000 OrElse (temp >= 39101 AndAlso temp <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((temp >= 39100 AndAlso temp <= 39198) OrElse temp < 0 OrElse temp > 65535)) Then
+                                    If temp <> 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                     End If
                                 Else
-                                    If x <> 0 Then
-                                        If x >= d + d2 \ 2 Then
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = x
+                                    If temp <> 0 Then
+                                        If temp >= lastAddress + lastLength \ 2 Then
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = temp
                                         Else
                                             MsgBox("Modbus/Jbus Input registers address is too small")
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                         End If
                                     End If
                                 End If
@@ -296,27 +296,27 @@ Partial Public Class frmConfig
                         Else
 
                             If e.RowIndex < inputData_CAN_29.Rows.Count Then
-                                inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                             Else 'updating the last row
-                                Dim x As Integer
+                                Dim temp As Integer
                                 Try
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                                 Catch EX5 As Exception
                                     Exit Sub
                                 End Try
 
 
-                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (x < 30001 OrElse x > 40000 OrElse (x >= 39101 AndAlso x <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((x >= 39100 AndAlso x <= 39198) OrElse x < 0 OrElse x > 65535)) Then
-                                    If x <> 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                If (cmbNewModbusMode.SelectedIndex = 0 AndAlso (temp < 30001 OrElse temp > 40000 OrElse (temp >= 39101 AndAlso temp <= 39199))) OrElse (cmbNewModbusMode.SelectedIndex = 1 AndAlso ((temp >= 39100 AndAlso temp <= 39198) OrElse temp < 0 OrElse temp > 65535)) Then
+                                    If temp <> 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                     End If
                                 Else
-                                    If x <> 0 Then
-                                        If x >= d + d2 \ 2 Then
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = x
+                                    If temp <> 0 Then
+                                        If temp >= lastAddress + lastLength \ 2 Then
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = temp
                                         Else
                                             MsgBox("Modbus/Jbus Input registers address is too small")
-                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                            dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
                                         End If
                                     End If
                                 End If
@@ -345,25 +345,25 @@ Partial Public Class frmConfig
                             End While
                         Else ' updating the last row
                             ' The AndAlso guard keeps row 0 from reading row -1. The row above's
-                            ' address and length, with fallbacks minrange and 2, are used only if
-                            ' this row's address is still empty at the end.
+                            ' address and length, with fallbacks defaultStartAddress and 2, are
+                            ' used only if this row's address is still empty at the end.
                             If e.RowIndex >= 1 AndAlso inputData_J1939.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             ElseIf e.RowIndex >= 1 Then
-                                d = inputData_J1939.Rows(e.RowIndex - 1).Item(0)
+                                lastAddress = inputData_J1939.Rows(e.RowIndex - 1).Item(0)
                             Else
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             End If
                             If e.RowIndex >= 1 AndAlso inputData_J1939.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                d2 = 2
+                                lastLength = 2
                             ElseIf e.RowIndex >= 1 Then
-                                d2 = CInt(inputData_J1939.Rows(e.RowIndex - 1).Item(1))
+                                lastLength = CInt(inputData_J1939.Rows(e.RowIndex - 1).Item(1))
                             Else
-                                d2 = 2
+                                lastLength = 2
                             End If
-                            Dim x As Integer
+                            Dim temp As Integer
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                             Catch EX5 As Exception
                                 Exit Sub
                             End Try
@@ -374,32 +374,32 @@ Partial Public Class frmConfig
                             ' stride of length \ 2. Example: 7 becomes 8.
                             If e.ColumnIndex = 1 Then
                                 'Length check
-                                If x > 1786 Then
+                                If temp > 1786 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1786
                                     MsgBox("Length cannot be bigger than 1786")
                                 Else
-                                    If x Mod 2 <> 0 OrElse x <= 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
+                                    If temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
                             End If
                             If e.ColumnIndex = 2 Then
                                 'PGN check
-                                If x < 0 Then
+                                If temp < 0 Then
                                     MsgBox("PGN must be positive Number")
                                     ' A negative PGN is replaced by its absolute value rather than
                                     ' rejected. Example: -61444 becomes 61444.
-                                    x = -x
-                                    dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x
+                                    temp = -temp
+                                    dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp
                                 Else
                                     ' 262144 is 2^18, and a PGN holds 18 bits, so 262143 (0x3FFFF)
                                     ' is the largest. The clamped value has PF 0xFF, so the PDU
                                     ' Format 1 test below leaves it unchanged.
-                                    If x >= 262144 Then
+                                    If temp >= 262144 Then
                                         MsgBox("Maximum PGN is 262143 ")
-                                        x = 262143
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x
+                                        temp = 262143
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp
                                     End If
                                 End If
                                 ' J1939 PDU Format 1 check. Masking with 65280 (0xFF00) keeps the
@@ -409,12 +409,12 @@ Partial Public Class frmConfig
                                 ' and keeps the upper bits. Example: 59905 has PF 0xEA, so it
                                 ' becomes 59904 and the user is warned. 61444 has PF 0xF0 and is
                                 ' kept as typed.
-                                If (x And 65280) < 61440 Then ' PDU Format 1
-                                    If x <> (x And 261888) Then
+                                If (temp And 65280) < 61440 Then ' PDU Format 1
+                                    If temp <> (temp And 261888) Then
                                         MsgBox("No this PGN for PDU Format 1 ")
                                     End If
-                                    x = x And 261888
-                                    dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x
+                                    temp = temp And 261888
+                                    dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp
                                 End If
                             End If
 
@@ -422,9 +422,9 @@ Partial Public Class frmConfig
                             ' after the row above. This way a row started from another column
                             ' still follows the row above.
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                             Catch EX5 As Exception
-                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                 Exit Sub
                             End Try
@@ -444,23 +444,23 @@ Partial Public Class frmConfig
                         Else
 
                             If e.RowIndex >= 1 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             ElseIf e.RowIndex >= 1 Then
-                                d = inputData_CAN_11.Rows(e.RowIndex - 1).Item(0)
+                                lastAddress = inputData_CAN_11.Rows(e.RowIndex - 1).Item(0)
                             Else
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             End If
                             If e.RowIndex >= 1 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                d2 = 2
+                                lastLength = 2
                             ElseIf e.RowIndex >= 1 Then
-                                d2 = CInt(inputData_CAN_11.Rows(e.RowIndex - 1).Item(1))
+                                lastLength = CInt(inputData_CAN_11.Rows(e.RowIndex - 1).Item(1))
                             Else
-                                d2 = 2
+                                lastLength = 2
                             End If
 
-                            Dim x As Integer
+                            Dim temp As Integer
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                             Catch EX5 As Exception
                                 Exit Sub
                             End Try
@@ -468,12 +468,12 @@ Partial Public Class frmConfig
                             ' lengths are rounded up as for J1939.
                             If e.ColumnIndex = 1 Then
                                 'Length check
-                                If x > 8 Then
+                                If temp > 8 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be bigger than 8")
                                 Else
-                                    If x Mod 2 <> 0 OrElse x <= 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
+                                    If temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
@@ -483,10 +483,10 @@ Partial Public Class frmConfig
                             ' values are clamped to 2047, and negative ones become 0.
                             If e.ColumnIndex = 2 Then
                                 '11 bit id
-                                If x > 2047 Then
+                                If temp > 2047 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 2047
                                     MsgBox("11 Bits CAN ID cannot be over 2047")
-                                ElseIf x < 0 Then
+                                ElseIf temp < 0 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 0
                                     MsgBox("11 Bits CAN ID cannot be minus number")
 
@@ -495,9 +495,9 @@ Partial Public Class frmConfig
                             ' Fills an empty address in the new row with the next free address, as
                             ' in the J1939 branch.
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                             Catch EX5 As Exception
-                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                 Exit Sub
                             End Try
@@ -516,35 +516,35 @@ Partial Public Class frmConfig
                         Else
 
                             If e.RowIndex >= 1 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             ElseIf e.RowIndex >= 1 Then
-                                d = inputData_CAN_29.Rows(e.RowIndex - 1).Item(0)
+                                lastAddress = inputData_CAN_29.Rows(e.RowIndex - 1).Item(0)
                             Else
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             End If
                             If e.RowIndex >= 1 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                d2 = 2
+                                lastLength = 2
                             ElseIf e.RowIndex >= 1 Then
-                                d2 = CInt(inputData_CAN_29.Rows(e.RowIndex - 1).Item(1))
+                                lastLength = CInt(inputData_CAN_29.Rows(e.RowIndex - 1).Item(1))
                             Else
-                                d2 = 2
+                                lastLength = 2
                             End If
 
-                            Dim x As Integer
+                            Dim temp As Integer
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                             Catch EX5 As Exception
                                 Exit Sub
                             End Try
                             If e.ColumnIndex = 1 Then
 
                                 'Length check
-                                If x > 8 Then
+                                If temp > 8 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be bigger than 8")
                                 Else
-                                    If x Mod 2 <> 0 OrElse x <= 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
+                                    If temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
@@ -556,10 +556,10 @@ Partial Public Class frmConfig
                             If e.ColumnIndex = 2 Then
 
                                 '29 bit id
-                                If x > 536870911 Then
+                                If temp > 536870911 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 536870911
                                     MsgBox("29 Bits CAN ID cannot be over 536870911")
-                                ElseIf x < 0 Then
+                                ElseIf temp < 0 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 0
                                     MsgBox("29 Bits CAN ID cannot be minus number")
 
@@ -567,9 +567,9 @@ Partial Public Class frmConfig
                             End If
                             ' Fills an empty address in the new row with the next free address.
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                             Catch EX5 As Exception
-                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                 Exit Sub
                             End Try
@@ -587,22 +587,22 @@ Partial Public Class frmConfig
                         Else
 
                             If e.RowIndex >= 1 AndAlso inputData_J1939.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             ElseIf e.RowIndex >= 1 Then
-                                d = inputData_J1939.Rows(e.RowIndex - 1).Item(0)
+                                lastAddress = inputData_J1939.Rows(e.RowIndex - 1).Item(0)
                             Else
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             End If
                             If e.RowIndex >= 1 AndAlso inputData_J1939.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                d2 = 2
+                                lastLength = 2
                             ElseIf e.RowIndex >= 1 Then
-                                d2 = CInt(inputData_J1939.Rows(e.RowIndex - 1).Item(1))
+                                lastLength = CInt(inputData_J1939.Rows(e.RowIndex - 1).Item(1))
                             Else
-                                d2 = 2
+                                lastLength = 2
                             End If
-                            Dim x As Integer
+                            Dim temp As Integer
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                             Catch EX5 As Exception
                                 Exit Sub
                             End Try
@@ -610,12 +610,12 @@ Partial Public Class frmConfig
                             ' Same 1786-byte cap and even rounding as above.
                             If e.ColumnIndex = 1 Then
                                 'Length check
-                                If x > 1786 Then
+                                If temp > 1786 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1786
                                     MsgBox("Length cannot be bigger than 1786")
                                 Else
-                                    If x Mod 2 <> 0 OrElse x <= 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
+                                    If temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
@@ -623,34 +623,34 @@ Partial Public Class frmConfig
                             ' Same sign, 18-bit and PDU Format 1 handling as above.
                             If e.ColumnIndex = 2 Then
                                 'PGN check
-                                If x < 0 Then
+                                If temp < 0 Then
                                     MsgBox("PGN must be positive Number")
-                                    x = -x
-                                    dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x
+                                    temp = -temp
+                                    dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp
                                 Else
-                                    If x >= 262144 Then
+                                    If temp >= 262144 Then
                                         MsgBox("Maximum PGN is 262143 ")
-                                        x = 262143
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x
+                                        temp = 262143
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp
                                     End If
                                 End If
                                 ' PDU Format 1 rule. PF is taken from bits 8 to 15. Below 240, the
                                 ' low byte of the PGN is cleared by the 0x3FF00 mask. Example:
                                 ' 59905 becomes 59904.
-                                If (x And 65280) < 61440 Then
-                                    If x <> (x And 261888) Then
+                                If (temp And 65280) < 61440 Then
+                                    If temp <> (temp And 261888) Then
                                         MsgBox("No this PGN for PDU Format 1 ")
                                     End If
-                                    x = x And 261888
-                                    dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = x
+                                    temp = temp And 261888
+                                    dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = temp
                                 End If
                             End If
                             ' A new row without an address gets the next free address after the
                             ' row above.
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                             Catch EX5 As Exception
-                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                 Exit Sub
                             End Try
@@ -663,35 +663,35 @@ Partial Public Class frmConfig
                         Else
 
                             If e.RowIndex >= 1 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             ElseIf e.RowIndex >= 1 Then
-                                d = inputData_CAN_11.Rows(e.RowIndex - 1).Item(0)
+                                lastAddress = inputData_CAN_11.Rows(e.RowIndex - 1).Item(0)
                             Else
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             End If
                             If e.RowIndex >= 1 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                d2 = 2
+                                lastLength = 2
                             ElseIf e.RowIndex >= 1 Then
-                                d2 = CInt(inputData_CAN_11.Rows(e.RowIndex - 1).Item(1))
+                                lastLength = CInt(inputData_CAN_11.Rows(e.RowIndex - 1).Item(1))
                             Else
-                                d2 = 2
+                                lastLength = 2
                             End If
 
-                            Dim x As Integer
+                            Dim temp As Integer
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                             Catch EX5 As Exception
                                 Exit Sub
                             End Try
                             ' CAN length is at most 8 bytes and always even.
                             If e.ColumnIndex = 1 Then
                                 'Length check
-                                If x > 8 Then
+                                If temp > 8 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be bigger than 8")
                                 Else
-                                    If x Mod 2 <> 0 OrElse x <= 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
+                                    If temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
@@ -699,19 +699,19 @@ Partial Public Class frmConfig
                             ' 11-bit ID clamped to 0 to 2047.
                             If e.ColumnIndex = 2 Then
                                 '11 bit id
-                                If x > 2047 Then
+                                If temp > 2047 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 2047
                                     MsgBox("11 Bits CAN ID cannot be over 2047")
-                                ElseIf x < 0 Then
+                                ElseIf temp < 0 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 0
                                     MsgBox("11 Bits CAN ID cannot be minus number")
 
                                 End If
                             End If
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                             Catch EX5 As Exception
-                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                 Exit Sub
                             End Try
@@ -723,34 +723,34 @@ Partial Public Class frmConfig
                         Else
 
                             If e.RowIndex >= 1 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             ElseIf e.RowIndex >= 1 Then
-                                d = inputData_CAN_29.Rows(e.RowIndex - 1).Item(0)
+                                lastAddress = inputData_CAN_29.Rows(e.RowIndex - 1).Item(0)
                             Else
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             End If
                             If e.RowIndex >= 1 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                d2 = 2
+                                lastLength = 2
                             ElseIf e.RowIndex >= 1 Then
-                                d2 = CInt(inputData_CAN_29.Rows(e.RowIndex - 1).Item(1))
+                                lastLength = CInt(inputData_CAN_29.Rows(e.RowIndex - 1).Item(1))
                             Else
-                                d2 = 2
+                                lastLength = 2
                             End If
 
-                            Dim x As Integer
+                            Dim temp As Integer
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                             Catch EX5 As Exception
                                 Exit Sub
                             End Try
                             If e.ColumnIndex = 1 Then
                                 'Length check
-                                If x > 8 Then
+                                If temp > 8 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 8
                                     MsgBox("Length cannot be bigger than 8")
                                 Else
-                                    If x Mod 2 <> 0 OrElse x <= 0 Then
-                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(x + 1, 2)
+                                    If temp Mod 2 <> 0 OrElse temp <= 0 Then
+                                        dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Math.Max(temp + 1, 2)
                                         MsgBox("Length must be even number")
                                     End If
                                 End If
@@ -759,18 +759,18 @@ Partial Public Class frmConfig
                             ' 29-bit ID clamped to 0 to 536870911.
                             If e.ColumnIndex = 2 Then
                                 '29 bit id
-                                If x > 536870911 Then
+                                If temp > 536870911 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 536870911
                                     MsgBox("29 Bits CAN ID cannot be over 536870911")
-                                ElseIf x < 0 Then
+                                ElseIf temp < 0 Then
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 0
                                     MsgBox("29 Bits CAN ID cannot be minus number")
                                 End If
                             End If
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                             Catch EX5 As Exception
-                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                 Exit Sub
                             End Try
@@ -798,29 +798,29 @@ Partial Public Class frmConfig
                                 End If
                             Else  ' updating the last row
                                 If e.RowIndex >= 1 AndAlso inputData_J1939.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                    d = minrange
+                                    lastAddress = defaultStartAddress
                                 ElseIf e.RowIndex >= 1 Then
-                                    d = inputData_J1939.Rows(e.RowIndex - 1).Item(0)
+                                    lastAddress = inputData_J1939.Rows(e.RowIndex - 1).Item(0)
                                 Else
-                                    d = minrange
+                                    lastAddress = defaultStartAddress
                                 End If
                                 If e.RowIndex >= 1 AndAlso inputData_J1939.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                    d2 = 2
+                                    lastLength = 2
                                 ElseIf e.RowIndex >= 1 Then
-                                    d2 = CInt(inputData_J1939.Rows(e.RowIndex - 1).Item(1))
+                                    lastLength = CInt(inputData_J1939.Rows(e.RowIndex - 1).Item(1))
                                 Else
-                                    d2 = 2
+                                    lastLength = 2
                                 End If
 
-                                Dim x As Integer
+                                Dim temp As Integer
                                 Try
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                                 Catch EX5 As Exception
                                     Exit Sub
                                 End Try
                                 If cmbCANMode.SelectedIndex <> 0 Then
                                     If e.ColumnIndex = 4 Then
-                                        If x < 1 OrElse x > 8 Then
+                                        If temp < 1 OrElse temp > 8 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 8")
                                         End If
@@ -830,7 +830,7 @@ Partial Public Class frmConfig
                                 ' else becomes 1. 1785 is one below the 1786-byte length cap.
                                 If cmbCANMode.SelectedIndex = 0 Then
                                     If e.ColumnIndex = 5 Then
-                                        If x < 1 OrElse x > 1785 Then
+                                        If temp < 1 OrElse temp > 1785 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 1785")
                                         End If
@@ -839,9 +839,9 @@ Partial Public Class frmConfig
                                 ' Fills an empty address in the new row with the next free
                                 ' address.
                                 Try
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                                 Catch EX5 As Exception
-                                    dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                    dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                     Exit Sub
                                 End Try
@@ -862,23 +862,23 @@ Partial Public Class frmConfig
                                 End If
                             Else  ' updating the last row
                                 If e.RowIndex >= 1 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                    d = minrange
+                                    lastAddress = defaultStartAddress
                                 ElseIf e.RowIndex >= 1 Then
-                                    d = inputData_CAN_11.Rows(e.RowIndex - 1).Item(0)
+                                    lastAddress = inputData_CAN_11.Rows(e.RowIndex - 1).Item(0)
                                 Else
-                                    d = minrange
+                                    lastAddress = defaultStartAddress
                                 End If
                                 If e.RowIndex >= 1 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                    d2 = 2
+                                    lastLength = 2
                                 ElseIf e.RowIndex >= 1 Then
-                                    d2 = CInt(inputData_CAN_11.Rows(e.RowIndex - 1).Item(1))
+                                    lastLength = CInt(inputData_CAN_11.Rows(e.RowIndex - 1).Item(1))
                                 Else
-                                    d2 = 2
+                                    lastLength = 2
                                 End If
 
-                                Dim x As Integer
+                                Dim temp As Integer
                                 Try
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                                 Catch EX5 As Exception
                                     Exit Sub
                                 End Try
@@ -886,7 +886,7 @@ Partial Public Class frmConfig
                                 ' becomes 1.
                                 If cmbCANMode.SelectedIndex <> 0 Then
                                     If e.ColumnIndex = 4 Then
-                                        If x < 1 OrElse x > 8 Then
+                                        If temp < 1 OrElse temp > 8 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 8")
                                         End If
@@ -894,7 +894,7 @@ Partial Public Class frmConfig
                                 End If
                                 If cmbCANMode.SelectedIndex = 0 Then
                                     If e.ColumnIndex = 5 Then
-                                        If x < 1 OrElse x > 1785 Then
+                                        If temp < 1 OrElse temp > 1785 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 1785")
                                         End If
@@ -904,9 +904,9 @@ Partial Public Class frmConfig
                                 ' Fills an empty address with the next free address, then ends the
                                 ' handler.
                                 Try
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                                 Catch EX5 As Exception
-                                    dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                    dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                     Exit Sub
                                 End Try
@@ -926,23 +926,23 @@ Partial Public Class frmConfig
                                 End If
                             Else  ' updating the last row
                                 If e.RowIndex >= 1 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                    d = minrange
+                                    lastAddress = defaultStartAddress
                                 ElseIf e.RowIndex >= 1 Then
-                                    d = inputData_CAN_29.Rows(e.RowIndex - 1).Item(0)
+                                    lastAddress = inputData_CAN_29.Rows(e.RowIndex - 1).Item(0)
                                 Else
-                                    d = minrange
+                                    lastAddress = defaultStartAddress
                                 End If
                                 If e.RowIndex >= 1 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                    d2 = 2
+                                    lastLength = 2
                                 ElseIf e.RowIndex >= 1 Then
-                                    d2 = CInt(inputData_CAN_29.Rows(e.RowIndex - 1).Item(1))
+                                    lastLength = CInt(inputData_CAN_29.Rows(e.RowIndex - 1).Item(1))
                                 Else
-                                    d2 = 2
+                                    lastLength = 2
                                 End If
 
-                                Dim x As Integer
+                                Dim temp As Integer
                                 Try
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                                 Catch EX5 As Exception
                                     Exit Sub
                                 End Try
@@ -950,7 +950,7 @@ Partial Public Class frmConfig
                                 ' becomes 1.
                                 If cmbCANMode.SelectedIndex <> 0 Then
                                     If e.ColumnIndex = 4 Then
-                                        If x < 1 OrElse x > 8 Then
+                                        If temp < 1 OrElse temp > 8 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 8")
                                         End If
@@ -958,7 +958,7 @@ Partial Public Class frmConfig
                                 End If
                                 If cmbCANMode.SelectedIndex = 0 Then
                                     If e.ColumnIndex = 5 Then
-                                        If x < 1 OrElse x > 1785 Then
+                                        If temp < 1 OrElse temp > 1785 Then
                                             dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                             MsgBox("Position is 1 to 1785")
                                         End If
@@ -967,9 +967,9 @@ Partial Public Class frmConfig
                                 ' Fills an empty address with the next free address, then ends the
                                 ' handler.
                                 Try
-                                    x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                    temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                                 Catch EX5 As Exception
-                                    dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                    dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                     Exit Sub
                                 End Try
@@ -991,29 +991,29 @@ Partial Public Class frmConfig
                             End If
                         Else  ' updating the last row
                             If e.RowIndex >= 1 AndAlso inputData_J1939.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             ElseIf e.RowIndex >= 1 Then
-                                d = inputData_J1939.Rows(e.RowIndex - 1).Item(0)
+                                lastAddress = inputData_J1939.Rows(e.RowIndex - 1).Item(0)
                             Else
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             End If
                             If e.RowIndex >= 1 AndAlso inputData_J1939.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                d2 = 2
+                                lastLength = 2
                             ElseIf e.RowIndex >= 1 Then
-                                d2 = CInt(inputData_J1939.Rows(e.RowIndex - 1).Item(1))
+                                lastLength = CInt(inputData_J1939.Rows(e.RowIndex - 1).Item(1))
                             Else
-                                d2 = 2
+                                lastLength = 2
                             End If
-                            Dim x As Integer
+                            Dim temp As Integer
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                             Catch EX5 As Exception
                                 Exit Sub
                             End Try
 
                             If cmbCANMode.SelectedIndex <> 0 Then
                                 If e.ColumnIndex = 4 Then
-                                    If x < 1 OrElse x > 8 Then
+                                    If temp < 1 OrElse temp > 8 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 8")
                                     End If
@@ -1022,7 +1022,7 @@ Partial Public Class frmConfig
                             ' J1939 data position accepts 1 to 1785; anything else becomes 1.
                             If cmbCANMode.SelectedIndex = 0 Then
                                 If e.ColumnIndex = 5 Then
-                                    If x < 1 OrElse x > 1785 Then
+                                    If temp < 1 OrElse temp > 1785 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 1785")
                                     End If
@@ -1031,9 +1031,9 @@ Partial Public Class frmConfig
 
                             ' Fills an empty address with the next free address.
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                             Catch EX5 As Exception
-                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                 Exit Sub
                             End Try
@@ -1047,30 +1047,30 @@ Partial Public Class frmConfig
                             End If
                         Else  ' updating the last row
                             If e.RowIndex >= 1 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             ElseIf e.RowIndex >= 1 Then
-                                d = inputData_CAN_11.Rows(e.RowIndex - 1).Item(0)
+                                lastAddress = inputData_CAN_11.Rows(e.RowIndex - 1).Item(0)
                             Else
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             End If
                             If e.RowIndex >= 1 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                d2 = 2
+                                lastLength = 2
                             ElseIf e.RowIndex >= 1 Then
-                                d2 = CInt(inputData_CAN_11.Rows(e.RowIndex - 1).Item(1))
+                                lastLength = CInt(inputData_CAN_11.Rows(e.RowIndex - 1).Item(1))
                             Else
-                                d2 = 2
+                                lastLength = 2
                             End If
 
-                            Dim x As Integer
+                            Dim temp As Integer
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                             Catch EX5 As Exception
                                 Exit Sub
                             End Try
                             ' CAN data position accepts 1 to 8; anything else becomes 1.
                             If cmbCANMode.SelectedIndex <> 0 Then
                                 If e.ColumnIndex = 4 Then
-                                    If x < 1 OrElse x > 8 Then
+                                    If temp < 1 OrElse temp > 8 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 8")
                                     End If
@@ -1078,7 +1078,7 @@ Partial Public Class frmConfig
                             End If
                             If cmbCANMode.SelectedIndex = 0 Then
                                 If e.ColumnIndex = 5 Then
-                                    If x < 1 OrElse x > 1785 Then
+                                    If temp < 1 OrElse temp > 1785 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 1785")
                                     End If
@@ -1087,9 +1087,9 @@ Partial Public Class frmConfig
 
                             ' Fills an empty address with the next free address.
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                             Catch EX5 As Exception
-                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                 Exit Sub
                             End Try
@@ -1102,30 +1102,30 @@ Partial Public Class frmConfig
                             End If
                         Else  ' updating the last row
                             If e.RowIndex >= 1 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1).Item(0).GetType IsNot GetType(Integer) Then
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             ElseIf e.RowIndex >= 1 Then
-                                d = inputData_CAN_29.Rows(e.RowIndex - 1).Item(0)
+                                lastAddress = inputData_CAN_29.Rows(e.RowIndex - 1).Item(0)
                             Else
-                                d = minrange
+                                lastAddress = defaultStartAddress
                             End If
                             If e.RowIndex >= 1 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1).Item(1).GetType IsNot GetType(Integer) Then
-                                d2 = 2
+                                lastLength = 2
                             ElseIf e.RowIndex >= 1 Then
-                                d2 = CInt(inputData_CAN_29.Rows(e.RowIndex - 1).Item(1))
+                                lastLength = CInt(inputData_CAN_29.Rows(e.RowIndex - 1).Item(1))
                             Else
-                                d2 = 2
+                                lastLength = 2
                             End If
 
-                            Dim x As Integer
+                            Dim temp As Integer
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                             Catch EX5 As Exception
                                 Exit Sub
                             End Try
                             ' CAN data position accepts 1 to 8; anything else becomes 1.
                             If cmbCANMode.SelectedIndex <> 0 Then
                                 If e.ColumnIndex = 4 Then
-                                    If x < 1 OrElse x > 8 Then
+                                    If temp < 1 OrElse temp > 8 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 8")
                                     End If
@@ -1133,7 +1133,7 @@ Partial Public Class frmConfig
                             End If
                             If cmbCANMode.SelectedIndex = 0 Then
                                 If e.ColumnIndex = 5 Then
-                                    If x < 1 OrElse x > 1785 Then
+                                    If temp < 1 OrElse temp > 1785 Then
                                         dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 1
                                         MsgBox("Position is 1 to 1785")
                                     End If
@@ -1142,9 +1142,9 @@ Partial Public Class frmConfig
 
                             ' Fills an empty address with the next free address.
                             Try
-                                x = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
+                                temp = Convert.ToInt32(dgvInputTable.Rows(e.RowIndex).Cells(0).Value)
                             Catch EX5 As Exception
-                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = d + d2 \ 2
+                                dgvInputTable.Rows(e.RowIndex).Cells(0).Value = lastAddress + lastLength \ 2
 
                                 Exit Sub
                             End Try
@@ -1165,7 +1165,7 @@ Partial Public Class frmConfig
         Select Case cmbCANMode.SelectedIndex
 
             Case 0
-                ' get d2 if needed (in case modbus address get set)
+                ' get lastLength if needed (in case modbus address get set)
 
                 Select Case e.ColumnIndex
                     Case 0
@@ -1175,7 +1175,7 @@ Partial Public Class frmConfig
                             ' next free address after the row above. The Exit Sub skips the
                             ' neighbour checks below, so the replacement is not compared with the
                             ' next row.
-                            If d < 30001 OrElse d > 40000 OrElse (d >= 39101 AndAlso d <= 39199) Then
+                            If lastAddress < 30001 OrElse lastAddress > 40000 OrElse (lastAddress >= 39101 AndAlso lastAddress <= 39199) Then
                                 MsgBox("Modbus Input Registers address must be 30001 to 40000 but not 39101 to 39199")
                                 ' The OrElse order matters here. On row 0 the right-hand side
                                 ' would index row -1.
@@ -1183,13 +1183,13 @@ Partial Public Class frmConfig
                                     inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = 30001
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
                                 Else
-                                    d = inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex)
+                                    lastAddress = inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex)
                                     If inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType IsNot GetType(Integer) Then
-                                        d2 = 2
+                                        lastLength = 2
                                     Else
-                                        d2 = inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
+                                        lastLength = inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
                                     End If
-                                    inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                    inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
                                 End If
 
@@ -1197,21 +1197,22 @@ Partial Public Class frmConfig
                             End If
                         Else
                             ' JBUS mode rejects 39100 to 39198 and anything outside 0 to 65535.
-                            ' The fallback for a first row is minrange, which is 0 in this mode.
-                            If d >= 39100 AndAlso d <= 39198 OrElse (d < 0 OrElse d > 65535) Then
+                            ' The fallback for a first row is defaultStartAddress, which is 0 in
+                            ' this mode.
+                            If lastAddress >= 39100 AndAlso lastAddress <= 39198 OrElse (lastAddress < 0 OrElse lastAddress > 65535) Then
                                 MsgBox("JBUS Input Registers address Cannot be 39100 to 39198, and cannot be minus and over 65535")
 
                                 If e.RowIndex = 0 OrElse inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex).GetType IsNot GetType(Integer) Then
-                                    inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = minrange
+                                    inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = defaultStartAddress
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
                                 Else
-                                    d = inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex)
+                                    lastAddress = inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex)
                                     If inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType IsNot GetType(Integer) Then
-                                        d2 = 2
+                                        lastLength = 2
                                     Else
-                                        d2 = inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
+                                        lastLength = inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
                                     End If
-                                    inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                    inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
 
                                 End If
@@ -1226,17 +1227,18 @@ Partial Public Class frmConfig
                         ' range checks above let through, so a lone first row is never clamped.
                         If e.RowIndex = 0 Then
                             Try
-                                j = inputData_J1939.Rows(e.RowIndex + 1)(e.ColumnIndex)
+                                nextAddress = inputData_J1939.Rows(e.RowIndex + 1)(e.ColumnIndex)
                             Catch ex As Exception
-                                j = 65536
+                                nextAddress = 65536
                             End Try
 
-                            If d >= j Then
-                                ' When j is a real address, the value becomes j - 1. Example: next
-                                ' row at 30010, typed 30012, result 30009.
-                                d = IIf(j = 65536, minrange, j - 1)
+                            If lastAddress >= nextAddress Then
+                                ' When nextAddress is a real address, the value becomes
+                                ' nextAddress - 1. Example: next row at 30010, typed 30012, result
+                                ' 30009.
+                                lastAddress = IIf(nextAddress = 65536, defaultStartAddress, nextAddress - 1)
                                 MsgBox("Modbus/Jbus input register address is too big")
-                                inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = d
+                                inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
 
                             End If
                         Else
@@ -1248,15 +1250,15 @@ Partial Public Class frmConfig
                             If inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex).GetType Is GetType(Integer) Then
                                 TmpInt3 = inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex)
                                 If inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType IsNot GetType(Integer) Then
-                                    d2 = 2
+                                    lastLength = 2
                                 Else
-                                    d2 = inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
+                                    lastLength = inputData_J1939.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
                                 End If
 
-                                If d < TmpInt3 + d2 \ 2 Then
-                                    d = TmpInt3 + d2 \ 2
+                                If lastAddress < TmpInt3 + lastLength \ 2 Then
+                                    lastAddress = TmpInt3 + lastLength \ 2
                                     MsgBox("Modbus/Jbus input register address is too small")
-                                    inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = d
+                                    inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                                 End If
                             End If
                             ' Upper bound from the next row, with 65536 again meaning there is
@@ -1267,7 +1269,7 @@ Partial Public Class frmConfig
                             Catch ex As Exception
                                 TmpInt3 = 65536 ' the last row'
                             End Try
-                            If d >= TmpInt3 AndAlso TmpInt3 <> 65536 Then
+                            If lastAddress >= TmpInt3 AndAlso TmpInt3 <> 65536 Then
                                 MsgBox("Modbus/Jbus input register address is too big")
                                 inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = TmpInt3 - 1
                             End If
@@ -1277,25 +1279,25 @@ Partial Public Class frmConfig
                     ' negative odd length positive: -3 becomes -2, then 2. -1 becomes 0, which is
                     ' raised to 2, the least length.
                     Case 1
-                        If d > 1786 Then
+                        If lastAddress > 1786 Then
                             MsgBox("Length cannot be bigger than 1786")
-                            d = 1786
+                            lastAddress = 1786
                         Else
-                            If d Mod 2 <> 0 Then
+                            If lastAddress Mod 2 <> 0 Then
                                 MsgBox("Length must be positive Even Number")
-                                d += 1
-                                d = Math.Max(Math.Abs(d), 2)
+                                lastAddress += 1
+                                lastAddress = Math.Max(Math.Abs(lastAddress), 2)
 
-                            ElseIf d <= 0 Then
+                            ElseIf lastAddress <= 0 Then
                                 MsgBox("Length must be positive Even Number")
-                                d = 2
+                                lastAddress = 2
                             End If
                         End If
                         ' A row that still has no address, for example because the length was
                         ' typed first, gets the next free address. That is the row above's address
                         ' plus half its length, or plus 1 when that length is empty, which equals
                         ' the default length 2 divided by two. The first row, and a row whose row
-                        ' above has no address either, gets minrange.
+                        ' above has no address either, gets defaultStartAddress.
                         If inputData_J1939.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
                             If e.RowIndex > 0 AndAlso inputData_J1939.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
                                 If inputData_J1939.Rows(e.RowIndex - 1)(1).GetType IsNot GetType(Integer) Then
@@ -1304,36 +1306,36 @@ Partial Public Class frmConfig
                                     inputData_J1939.Rows(e.RowIndex)(0) = CInt(inputData_J1939.Rows(e.RowIndex - 1)(0)) + CInt(inputData_J1939.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_J1939.Rows(e.RowIndex)(0) = minrange
+                                inputData_J1939.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
                         ' The checked value is written back only after the address fill above, so
                         ' both land in the same row.
-                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
 
                     ' PGN handling: a negative value becomes its absolute value, 262144 and above
                     ' becomes 262143, and then the PDU Format 1 rule applies.
                     Case 2
-                        If d < 0 Then
+                        If lastAddress < 0 Then
                             MsgBox("PGN must be positive Number")
-                            d = -d
+                            lastAddress = -lastAddress
                         Else
                             ' 262144 is 2^18, so any PGN above 18 bits is clamped to 262143. That
                             ' value then passes the PDU Format 1 test untouched.
-                            If d >= 262144 Then
+                            If lastAddress >= 262144 Then
                                 MsgBox("Maximum PGN is 262143 ")
-                                d = 262143
+                                lastAddress = 262143
                             End If
                         End If
                         ' Same PDU Format 1 rule as in the new-row path. A PGN with PF under 240
                         ' loses its low byte. Example: 59905 becomes 59904, while 61444 passes
                         ' unchanged. The message appears only when the low byte was not already
                         ' zero, but the mask is always applied.
-                        If (d And 65280) < 61440 Then ' PDU Format 1
-                            If d <> (d And 261888) Then
+                        If (lastAddress And 65280) < 61440 Then ' PDU Format 1
+                            If lastAddress <> (lastAddress And 261888) Then
                                 MsgBox("No this PGN for PDU Format 1 ")
                             End If
-                            d = d And 261888
+                            lastAddress = lastAddress And 261888
                         End If
                         ' An empty address is filled from the row above, as for the length column.
                         If inputData_J1939.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
@@ -1344,17 +1346,17 @@ Partial Public Class frmConfig
                                     inputData_J1939.Rows(e.RowIndex)(0) = CInt(inputData_J1939.Rows(e.RowIndex - 1)(0)) + CInt(inputData_J1939.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_J1939.Rows(e.RowIndex)(0) = minrange
+                                inputData_J1939.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
-                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
 
                     ' Source address range is 0 to 253. Negative values and 254 and above all
                     ' become 253.
                     Case 3
-                        If d >= 254 OrElse d < 0 Then
+                        If lastAddress >= 254 OrElse lastAddress < 0 Then
                             MsgBox("source cannot be over 254 or negative number")
-                            d = 253
+                            lastAddress = 253
                         End If
                         If inputData_J1939.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
                             If e.RowIndex > 0 AndAlso inputData_J1939.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
@@ -1364,15 +1366,15 @@ Partial Public Class frmConfig
                                     inputData_J1939.Rows(e.RowIndex)(0) = CInt(inputData_J1939.Rows(e.RowIndex - 1)(0)) + CInt(inputData_J1939.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_J1939.Rows(e.RowIndex)(0) = minrange
+                                inputData_J1939.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
-                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                     ' Update rate range is 0 to 60000. Values outside it become 0.
                     Case 4
-                        If d < 0 OrElse d > 60000 Then
+                        If lastAddress < 0 OrElse lastAddress > 60000 Then
                             MsgBox("Update Rate cannot be minus or over 60000")
-                            d = 0
+                            lastAddress = 0
                         End If
                         If inputData_J1939.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
                             If e.RowIndex > 0 AndAlso inputData_J1939.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
@@ -1382,23 +1384,23 @@ Partial Public Class frmConfig
                                     inputData_J1939.Rows(e.RowIndex)(0) = CInt(inputData_J1939.Rows(e.RowIndex - 1)(0)) + CInt(inputData_J1939.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_J1939.Rows(e.RowIndex)(0) = minrange
+                                inputData_J1939.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
-                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                     ' Data position is 1-based, from 1 to 1785. Zero and negative values become 1,
                     ' and larger ones become 1785. On this path the value is clamped, while the
                     ' new-row path resets it to 1.
                     Case 5
-                        If d = 0 Then
+                        If lastAddress = 0 Then
                             MsgBox("Data Posion is 1-based index, it should be 1 for first location")
-                            d = 1
-                        ElseIf d < 0 Then
+                            lastAddress = 1
+                        ElseIf lastAddress < 0 Then
                             MsgBox("Data Posion must be positive number")
-                            d = 1
-                        ElseIf d > 1785 Then
+                            lastAddress = 1
+                        ElseIf lastAddress > 1785 Then
                             MsgBox("Position is 1 to 1785")
-                            d = 1785
+                            lastAddress = 1785
                         End If
                         If inputData_J1939.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
                             If e.RowIndex > 0 AndAlso inputData_J1939.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
@@ -1408,11 +1410,11 @@ Partial Public Class frmConfig
                                     inputData_J1939.Rows(e.RowIndex)(0) = CInt(inputData_J1939.Rows(e.RowIndex - 1)(0)) + CInt(inputData_J1939.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_J1939.Rows(e.RowIndex)(0) = minrange
+                                inputData_J1939.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
 
-                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_J1939.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                 End Select
             ' 11-bit CAN table. The address rules are the same as for J1939. Column 2 is the
             ' identifier, 3 the update rate and 4 the data position.
@@ -1422,41 +1424,41 @@ Partial Public Class frmConfig
                     Case 0
                         If cmbNewModbusMode.SelectedIndex = 0 Then
                             ' Modbus range check with the same fallbacks as in the J1939 case.
-                            If d < 30001 OrElse d > 40000 OrElse (d >= 39101 AndAlso d <= 39199) Then
+                            If lastAddress < 30001 OrElse lastAddress > 40000 OrElse (lastAddress >= 39101 AndAlso lastAddress <= 39199) Then
                                 MsgBox("Modbus Input Registers address must be 30001 to 40000 but not 39101 to 39199")
                                 If e.RowIndex = 0 OrElse inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex).GetType IsNot GetType(Integer) Then
                                     inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = 30001
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
                                 Else
-                                    d = inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex)
+                                    lastAddress = inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex)
                                     If inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType IsNot GetType(Integer) Then
-                                        d2 = 2
+                                        lastLength = 2
                                     Else
-                                        d2 = inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
+                                        lastLength = inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
                                     End If
-                                    inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                    inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
                                 End If
 
                                 Exit Sub ' exit if needed
                             End If
                         Else
-                            ' JBUS range check. The fallback for a first row is minrange, which is
-                            ' 0.
-                            If d >= 39100 AndAlso d <= 39198 OrElse (d < 0 OrElse d > 65535) Then
+                            ' JBUS range check. The fallback for a first row is
+                            ' defaultStartAddress, which is 0.
+                            If lastAddress >= 39100 AndAlso lastAddress <= 39198 OrElse (lastAddress < 0 OrElse lastAddress > 65535) Then
                                 MsgBox("JBUS Input Registers address Cannot be 39100 to 39198, and cannot be minus and over 65535")
 
                                 If e.RowIndex = 0 OrElse inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex).GetType IsNot GetType(Integer) Then
-                                    inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = minrange
+                                    inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = defaultStartAddress
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
                                 Else
-                                    d = inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex)
+                                    lastAddress = inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex)
                                     If inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType IsNot GetType(Integer) Then
-                                        d2 = 2
+                                        lastLength = 2
                                     Else
-                                        d2 = inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
+                                        lastLength = inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
                                     End If
-                                    inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                    inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
 
                                 End If
@@ -1468,14 +1470,14 @@ Partial Public Class frmConfig
                         ' no next row.
                         If e.RowIndex = 0 Then
                             Try
-                                j = inputData_CAN_11.Rows(e.RowIndex + 1)(e.ColumnIndex)
+                                nextAddress = inputData_CAN_11.Rows(e.RowIndex + 1)(e.ColumnIndex)
                             Catch ex As Exception
-                                j = 65536
+                                nextAddress = 65536
                             End Try
-                            If d >= j Then
-                                d = IIf(j = 65536, minrange, j - 1)
+                            If lastAddress >= nextAddress Then
+                                lastAddress = IIf(nextAddress = 65536, defaultStartAddress, nextAddress - 1)
                                 MsgBox("Modbus/Jbus input register address is too big")
-                                inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = d
+                                inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
 
                             End If
                         Else
@@ -1486,16 +1488,16 @@ Partial Public Class frmConfig
                             If inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex).GetType Is GetType(Integer) Then
                                 TmpInt4 = inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex)
                                 If inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType IsNot GetType(Integer) Then
-                                    d2 = 2
+                                    lastLength = 2
                                 Else
-                                    d2 = inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
+                                    lastLength = inputData_CAN_11.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
                                 End If
 
-                                If d < TmpInt4 + d2 \ 2 Then
-                                    d = TmpInt4 + d2 \ 2
+                                If lastAddress < TmpInt4 + lastLength \ 2 Then
+                                    lastAddress = TmpInt4 + lastLength \ 2
                                     MsgBox("Modbus/Jbus input register address is too small")
 
-                                    inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = d
+                                    inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                                 End If
                             End If
                             Try
@@ -1503,7 +1505,7 @@ Partial Public Class frmConfig
                             Catch ex As Exception
                                 TmpInt4 = 65536 ' the last row'
                             End Try
-                            If d >= TmpInt4 AndAlso TmpInt4 <> 65536 Then
+                            If lastAddress >= TmpInt4 AndAlso TmpInt4 <> 65536 Then
                                 MsgBox("Modbus/Jbus input register address is too big")
                                 inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = TmpInt4 - 1
                             End If
@@ -1511,18 +1513,18 @@ Partial Public Class frmConfig
                     Case 1
                         ' CAN length is at most 8 bytes. Odd values are rounded up, and zero or
                         ' negative even values become 2.
-                        If d > 8 Then
+                        If lastAddress > 8 Then
                             MsgBox("Length cannot be bigger than 8")
-                            d = 8
+                            lastAddress = 8
                         Else
-                            If d Mod 2 <> 0 Then
+                            If lastAddress Mod 2 <> 0 Then
                                 MsgBox("Length must be positive Even Number")
-                                d += 1
-                                d = Math.Max(Math.Abs(d), 2)
+                                lastAddress += 1
+                                lastAddress = Math.Max(Math.Abs(lastAddress), 2)
 
-                            ElseIf d <= 0 Then
+                            ElseIf lastAddress <= 0 Then
                                 MsgBox("Length must be positive Even Number")
-                                d = 2
+                                lastAddress = 2
                             End If
                         End If
                         If inputData_CAN_11.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
@@ -1533,16 +1535,16 @@ Partial Public Class frmConfig
                                     inputData_CAN_11.Rows(e.RowIndex)(0) = CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(0)) + CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_CAN_11.Rows(e.RowIndex)(0) = minrange
+                                inputData_CAN_11.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
-                        inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                     Case 2
                         ' Out-of-range IDs, negative ones included, become 2047 here. The new-row
                         ' path sets negatives to 0 instead.
-                        If d >= 2048 OrElse d < 0 Then
+                        If lastAddress >= 2048 OrElse lastAddress < 0 Then
                             MsgBox("Range must be 0 to 2047 for CAN BUS 11 bits ID ")
-                            d = 2047
+                            lastAddress = 2047
                         End If
                         If inputData_CAN_11.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
                             If e.RowIndex > 0 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
@@ -1552,15 +1554,15 @@ Partial Public Class frmConfig
                                     inputData_CAN_11.Rows(e.RowIndex)(0) = CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(0)) + CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_CAN_11.Rows(e.RowIndex)(0) = minrange
+                                inputData_CAN_11.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
-                        inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                     Case 3
                         ' Update rate range is 0 to 60000. Values outside it become 0.
-                        If d < 0 OrElse d > 60000 Then
+                        If lastAddress < 0 OrElse lastAddress > 60000 Then
                             MsgBox("Update Rate cannot be minus or over 60000")
-                            d = 0
+                            lastAddress = 0
                         End If
                         If inputData_CAN_11.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
                             If e.RowIndex > 0 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
@@ -1570,23 +1572,23 @@ Partial Public Class frmConfig
                                     inputData_CAN_11.Rows(e.RowIndex)(0) = CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(0)) + CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_CAN_11.Rows(e.RowIndex)(0) = minrange
+                                inputData_CAN_11.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
-                        inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
 
                     ' CAN data position is 1-based, from 1 to 8. Zero and negative values become
                     ' 1, and larger ones become 8.
                     Case 4
-                        If d = 0 Then
+                        If lastAddress = 0 Then
                             MsgBox("Data Posion is 1-based index, it should be 1 for first location")
-                            d = 1
-                        ElseIf d < 0 Then
+                            lastAddress = 1
+                        ElseIf lastAddress < 0 Then
                             MsgBox("Data Posion is 1-based index, it should not be minus")
-                            d = 1
-                        ElseIf d > 8 Then
+                            lastAddress = 1
+                        ElseIf lastAddress > 8 Then
                             MsgBox("CAN BUS Maximum data Length is 8, data posion is too big")
-                            d = 8
+                            lastAddress = 8
                         End If
                         If inputData_CAN_11.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
                             If e.RowIndex > 0 AndAlso inputData_CAN_11.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
@@ -1596,11 +1598,11 @@ Partial Public Class frmConfig
                                     inputData_CAN_11.Rows(e.RowIndex)(0) = CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(0)) + CInt(inputData_CAN_11.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_CAN_11.Rows(e.RowIndex)(0) = minrange
+                                inputData_CAN_11.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
 
-                        inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_CAN_11.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                 End Select
 
             ' 29-bit CAN table. Same column layout and address rules as the 11-bit table.
@@ -1610,38 +1612,38 @@ Partial Public Class frmConfig
                     Case 0
                         ' Modbus range check with the same fallbacks as above.
                         If cmbNewModbusMode.SelectedIndex = 0 Then
-                            If d < 30001 OrElse d > 40000 OrElse (d >= 39101 AndAlso d <= 39199) Then
+                            If lastAddress < 30001 OrElse lastAddress > 40000 OrElse (lastAddress >= 39101 AndAlso lastAddress <= 39199) Then
                                 MsgBox("Modbus Input Registers address must be 30001 to 40000 but not 39101 to 39199")
                                 If e.RowIndex = 0 OrElse inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex).GetType IsNot GetType(Integer) Then
                                     inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = 30001
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
                                 Else
-                                    d = inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex)
+                                    lastAddress = inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex)
                                     If inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType IsNot GetType(Integer) Then
-                                        d2 = 2
+                                        lastLength = 2
                                     Else
-                                        d2 = inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
+                                        lastLength = inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
                                     End If
-                                    inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                    inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
                                 End If
 
                                 Exit Sub ' exit if needed
                             End If
                         Else
-                            If d >= 39100 AndAlso d <= 39198 OrElse (d < 0 OrElse d > 65535) Then
+                            If lastAddress >= 39100 AndAlso lastAddress <= 39198 OrElse (lastAddress < 0 OrElse lastAddress > 65535) Then
                                 MsgBox("JBUS Input Registers address Cannot be 39100 to 39198, and cannot be minus and over 65535")
                                 If e.RowIndex = 0 OrElse inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex).GetType IsNot GetType(Integer) Then
-                                    inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = minrange
+                                    inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = defaultStartAddress
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
                                 Else
-                                    d = inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex)
+                                    lastAddress = inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex)
                                     If inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType IsNot GetType(Integer) Then
-                                        d2 = 2
+                                        lastLength = 2
                                     Else
-                                        d2 = inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
+                                        lastLength = inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
                                     End If
-                                    inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = d + d2 \ 2
+                                    inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress + lastLength \ 2
                                     dgvInputTable.Rows(e.RowIndex).Cells(e.ColumnIndex).Selected = True
 
                                 End If
@@ -1653,14 +1655,14 @@ Partial Public Class frmConfig
                         ' there is none.
                         If e.RowIndex = 0 Then
                             Try
-                                j = inputData_CAN_29.Rows(e.RowIndex + 1)(e.ColumnIndex)
+                                nextAddress = inputData_CAN_29.Rows(e.RowIndex + 1)(e.ColumnIndex)
                             Catch ex As Exception
-                                j = 65536
+                                nextAddress = 65536
                             End Try
-                            If d >= j Then
-                                d = IIf(j = 65536, minrange, j - 1)
+                            If lastAddress >= nextAddress Then
+                                lastAddress = IIf(nextAddress = 65536, defaultStartAddress, nextAddress - 1)
                                 MsgBox("Modbus/Jbus input register address is too big")
-                                inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = d
+                                inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
 
                             End If
                         Else
@@ -1671,15 +1673,15 @@ Partial Public Class frmConfig
                                 TmpInt5 = inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex)
 
                                 If inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1).GetType IsNot GetType(Integer) Then
-                                    d2 = 2
+                                    lastLength = 2
                                 Else
-                                    d2 = inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
+                                    lastLength = inputData_CAN_29.Rows(e.RowIndex - 1)(e.ColumnIndex + 1)
                                 End If
 
-                                If d < TmpInt5 + d2 \ 2 Then
-                                    d = TmpInt5 + d2 \ 2
+                                If lastAddress < TmpInt5 + lastLength \ 2 Then
+                                    lastAddress = TmpInt5 + lastLength \ 2
                                     MsgBox("Modbus/Jbus input register address is too small")
-                                    inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = d
+                                    inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                                 End If
                             End If
                             Try
@@ -1687,7 +1689,7 @@ Partial Public Class frmConfig
                             Catch ex As Exception
                                 TmpInt5 = 65536 ' the last row'
                             End Try
-                            If d >= TmpInt5 AndAlso TmpInt5 <> 65536 Then
+                            If lastAddress >= TmpInt5 AndAlso TmpInt5 <> 65536 Then
                                 MsgBox("Modbus/Jbus input register address is too big")
                                 inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = TmpInt5 - 1
 
@@ -1695,18 +1697,18 @@ Partial Public Class frmConfig
                         End If
                     Case 1
                         ' CAN length is at most 8 bytes and is forced even and positive.
-                        If d > 8 Then
+                        If lastAddress > 8 Then
                             MsgBox("Length cannot be bigger than 8")
-                            d = 8
+                            lastAddress = 8
                         Else
-                            If d Mod 2 <> 0 Then
+                            If lastAddress Mod 2 <> 0 Then
                                 MsgBox("Length must be positive Even Number")
-                                d += 1
-                                d = Math.Max(Math.Abs(d), 2)
+                                lastAddress += 1
+                                lastAddress = Math.Max(Math.Abs(lastAddress), 2)
 
-                            ElseIf d <= 0 Then
+                            ElseIf lastAddress <= 0 Then
                                 MsgBox("Length must be positive Even Number")
-                                d = 2
+                                lastAddress = 2
                             End If
                         End If
                         If inputData_CAN_29.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
@@ -1717,16 +1719,16 @@ Partial Public Class frmConfig
                                     inputData_CAN_29.Rows(e.RowIndex)(0) = CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(0)) + CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_CAN_29.Rows(e.RowIndex)(0) = minrange
+                                inputData_CAN_29.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
-                        inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                     Case 2  ' 29 bit id
                         ' 536870912 is 2^29. Any value out of range, negative ones included,
                         ' becomes 536870911.
-                        If d >= 536870912 OrElse d < 0 Then
+                        If lastAddress >= 536870912 OrElse lastAddress < 0 Then
                             MsgBox("Range must be 0 to 536870911 for CAN BUS 29 bits ID ")
-                            d = 536870911
+                            lastAddress = 536870911
                         End If
                         If inputData_CAN_29.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
                             If e.RowIndex > 0 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
@@ -1736,15 +1738,15 @@ Partial Public Class frmConfig
                                     inputData_CAN_29.Rows(e.RowIndex)(0) = CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(0)) + CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_CAN_29.Rows(e.RowIndex)(0) = minrange
+                                inputData_CAN_29.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
-                        inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                     Case 3
                         ' Update rate range is 0 to 60000. Values outside it become 0.
-                        If d < 0 OrElse d > 60000 Then
+                        If lastAddress < 0 OrElse lastAddress > 60000 Then
                             MsgBox("Update Rate cannot be minus or over 60000")
-                            d = 0
+                            lastAddress = 0
                         End If
                         If inputData_CAN_29.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
                             If e.RowIndex > 0 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
@@ -1754,22 +1756,22 @@ Partial Public Class frmConfig
                                     inputData_CAN_29.Rows(e.RowIndex)(0) = CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(0)) + CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_CAN_29.Rows(e.RowIndex)(0) = minrange
+                                inputData_CAN_29.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
-                        inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
 
                     Case 4
                         ' CAN data position is 1-based and clamped to the range 1 to 8.
-                        If d = 0 Then
+                        If lastAddress = 0 Then
                             MsgBox("Data Posion is 1-based index, it should be 1 for first location")
-                            d = 1
-                        ElseIf d < 0 Then
+                            lastAddress = 1
+                        ElseIf lastAddress < 0 Then
                             MsgBox("Data Posion is 1-based index, it should not be minus")
-                            d = 1
-                        ElseIf d > 8 Then
+                            lastAddress = 1
+                        ElseIf lastAddress > 8 Then
                             MsgBox("CAN BUS Maximum data Length is 8, data posion is too big")
-                            d = 8
+                            lastAddress = 8
                         End If
                         If inputData_CAN_29.Rows(e.RowIndex)(0).GetType IsNot GetType(Integer) Then
                             If e.RowIndex > 0 AndAlso inputData_CAN_29.Rows(e.RowIndex - 1)(0).GetType Is GetType(Integer) Then
@@ -1779,10 +1781,10 @@ Partial Public Class frmConfig
                                     inputData_CAN_29.Rows(e.RowIndex)(0) = CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(0)) + CInt(inputData_CAN_29.Rows(e.RowIndex - 1)(1)) \ 2
                                 End If
                             Else
-                                inputData_CAN_29.Rows(e.RowIndex)(0) = minrange
+                                inputData_CAN_29.Rows(e.RowIndex)(0) = defaultStartAddress
                             End If
                         End If
-                        inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = d
+                        inputData_CAN_29.Rows(e.RowIndex)(e.ColumnIndex) = lastAddress
                 End Select
         End Select
     End Sub
