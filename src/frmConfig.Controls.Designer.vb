@@ -34,7 +34,7 @@ Partial Class frmConfig
     Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
     Private WithEvents ConnectBut As System.Windows.Forms.Button
     Private WithEvents DisconnectBut As System.Windows.Forms.Button
-    Friend WithEvents StatusLable1 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents StatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents StatusProgress As System.Windows.Forms.ToolStripProgressBar
     Friend WithEvents btnScanModbusID As System.Windows.Forms.Button
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
@@ -57,7 +57,7 @@ Partial Class frmConfig
     Friend WithEvents Label14 As System.Windows.Forms.Label
     Friend WithEvents Label11 As System.Windows.Forms.Label
     Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
-    Friend WithEvents chkArbitaryAddrCapable As System.Windows.Forms.CheckBox
+    Friend WithEvents chkArbitraryAddrCapable As System.Windows.Forms.CheckBox
     Friend WithEvents Label26 As System.Windows.Forms.Label
     Friend WithEvents Label25 As System.Windows.Forms.Label
     Friend WithEvents Label28 As System.Windows.Forms.Label

@@ -24,7 +24,7 @@ Partial Class frmConfig
         Me.chkEnableAddressClaim = New System.Windows.Forms.CheckBox()
         Me.GroupBox3 = New System.Windows.Forms.GroupBox()
         Me.GroupBox4 = New System.Windows.Forms.GroupBox()
-        Me.chkArbitaryAddrCapable = New System.Windows.Forms.CheckBox()
+        Me.chkArbitraryAddrCapable = New System.Windows.Forms.CheckBox()
         Me.Label26 = New System.Windows.Forms.Label()
         Me.Label25 = New System.Windows.Forms.Label()
         Me.Label28 = New System.Windows.Forms.Label()
@@ -40,7 +40,7 @@ Partial Class frmConfig
         Me.txtVehicleSystem = New System.Windows.Forms.TextBox()
         Me.txtIdentity = New System.Windows.Forms.TextBox()
         Me.txtFunctionInstance = New System.Windows.Forms.TextBox()
-        Me.txtFuction = New System.Windows.Forms.TextBox()
+        Me.txtFunction = New System.Windows.Forms.TextBox()
         Me.txtName1 = New System.Windows.Forms.TextBox()
         Me.txtName2 = New System.Windows.Forms.TextBox()
         Me.txtName3 = New System.Windows.Forms.TextBox()
@@ -109,7 +109,7 @@ Partial Class frmConfig
         Me.dgvInputTable = New System.Windows.Forms.DataGridView()
         Me.SerialPort1 = New System.IO.Ports.SerialPort(Me.components)
         Me.StatusStrip1 = New System.Windows.Forms.StatusStrip()
-        Me.StatusLable1 = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.StatusLabel1 = New System.Windows.Forms.ToolStripStatusLabel()
         Me.StatusProgress = New System.Windows.Forms.ToolStripProgressBar()
         Me.GroupBox5 = New System.Windows.Forms.GroupBox()
         Me.rdoRS485 = New System.Windows.Forms.RadioButton()
@@ -288,7 +288,7 @@ Partial Class frmConfig
         '
         'GroupBox4
         '
-        Me.GroupBox4.Controls.Add(Me.chkArbitaryAddrCapable)
+        Me.GroupBox4.Controls.Add(Me.chkArbitraryAddrCapable)
         Me.GroupBox4.Controls.Add(Me.Label26)
         Me.GroupBox4.Controls.Add(Me.Label25)
         Me.GroupBox4.Controls.Add(Me.Label28)
@@ -304,7 +304,7 @@ Partial Class frmConfig
         Me.GroupBox4.Controls.Add(Me.txtVehicleSystem)
         Me.GroupBox4.Controls.Add(Me.txtIdentity)
         Me.GroupBox4.Controls.Add(Me.txtFunctionInstance)
-        Me.GroupBox4.Controls.Add(Me.txtFuction)
+        Me.GroupBox4.Controls.Add(Me.txtFunction)
         Me.GroupBox4.Location = New System.Drawing.Point(18, 91)
         Me.GroupBox4.Name = "GroupBox4"
         Me.GroupBox4.Size = New System.Drawing.Size(639, 109)
@@ -312,16 +312,16 @@ Partial Class frmConfig
         Me.GroupBox4.TabStop = False
         Me.GroupBox4.Text = "Name Components (Decimal)"
         '
-        'chkArbitaryAddrCapable
+        'chkArbitraryAddrCapable
         '
-        Me.chkArbitaryAddrCapable.AutoSize = True
-        Me.chkArbitaryAddrCapable.CheckAlign = System.Drawing.ContentAlignment.MiddleRight
-        Me.chkArbitaryAddrCapable.Location = New System.Drawing.Point(441, 83)
-        Me.chkArbitaryAddrCapable.Name = "chkArbitaryAddrCapable"
-        Me.chkArbitaryAddrCapable.Size = New System.Drawing.Size(153, 17)
-        Me.chkArbitaryAddrCapable.TabIndex = 4
-        Me.chkArbitaryAddrCapable.Text = "Arbitary Address Capable   "
-        Me.chkArbitaryAddrCapable.UseVisualStyleBackColor = True
+        Me.chkArbitraryAddrCapable.AutoSize = True
+        Me.chkArbitraryAddrCapable.CheckAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.chkArbitraryAddrCapable.Location = New System.Drawing.Point(441, 83)
+        Me.chkArbitraryAddrCapable.Name = "chkArbitraryAddrCapable"
+        Me.chkArbitraryAddrCapable.Size = New System.Drawing.Size(153, 17)
+        Me.chkArbitraryAddrCapable.TabIndex = 4
+        Me.chkArbitraryAddrCapable.Text = "Arbitary Address Capable   "
+        Me.chkArbitraryAddrCapable.UseVisualStyleBackColor = True
         '
         'Label26
         '
@@ -457,13 +457,13 @@ Partial Class frmConfig
         Me.txtFunctionInstance.TabIndex = 1
         Me.txtFunctionInstance.Text = "0"
         '
-        'txtFuction
+        'txtFunction
         '
-        Me.txtFuction.Location = New System.Drawing.Point(130, 27)
-        Me.txtFuction.Name = "txtFuction"
-        Me.txtFuction.Size = New System.Drawing.Size(29, 20)
-        Me.txtFuction.TabIndex = 1
-        Me.txtFuction.Text = "0"
+        Me.txtFunction.Location = New System.Drawing.Point(130, 27)
+        Me.txtFunction.Name = "txtFunction"
+        Me.txtFunction.Size = New System.Drawing.Size(29, 20)
+        Me.txtFunction.TabIndex = 1
+        Me.txtFunction.Text = "0"
         '
         'txtName1
         '
@@ -1124,18 +1124,18 @@ Partial Class frmConfig
         '
         'StatusStrip1
         '
-        Me.StatusStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StatusLable1, Me.StatusProgress})
+        Me.StatusStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StatusLabel1, Me.StatusProgress})
         Me.StatusStrip1.Location = New System.Drawing.Point(0, 663)
         Me.StatusStrip1.Name = "StatusStrip1"
         Me.StatusStrip1.Size = New System.Drawing.Size(920, 22)
         Me.StatusStrip1.TabIndex = 2
         Me.StatusStrip1.Text = "StatusStrip1"
         '
-        'StatusLable1
+        'StatusLabel1
         '
-        Me.StatusLable1.Name = "StatusLable1"
-        Me.StatusLable1.Size = New System.Drawing.Size(74, 17)
-        Me.StatusLable1.Text = "COM Closed"
+        Me.StatusLabel1.Name = "StatusLabel1"
+        Me.StatusLabel1.Size = New System.Drawing.Size(74, 17)
+        Me.StatusLabel1.Text = "COM Closed"
         '
         'StatusProgress
         '

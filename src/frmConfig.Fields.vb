@@ -88,9 +88,9 @@ Partial Public Class frmConfig
 
         Value = Convert.ToUInt16(txtName8.Text, 16)
         If (Value And &H80) = &H80 Then
-            chkArbitaryAddrCapable.Checked = True
+            chkArbitraryAddrCapable.Checked = True
         Else
-            chkArbitaryAddrCapable.Checked = False
+            chkArbitraryAddrCapable.Checked = False
         End If
         cmbIndustryGroup.SelectedIndex = ((Value >> 4) And 7US)
         cmbVehicleSystemInstance.SelectedIndex = (Value And &HFUS)
@@ -107,7 +107,7 @@ Partial Public Class frmConfig
     Private Sub txtName6_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtName6.Validated
         Dim Value As UInt16
         Value = Convert.ToUInt16(txtName6.Text, 16)
-        txtFuction.Text = UCase(Convert.ToString(Value))
+        txtFunction.Text = UCase(Convert.ToString(Value))
     End Sub
 
     Private Sub txtName5_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtName5.Validated
@@ -187,26 +187,26 @@ Partial Public Class frmConfig
         End If
     End Sub
 
-    Private Sub txtFuction_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtFuction.Validated
+    Private Sub txtFuction_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtFunction.Validated
         Dim Value As UInt16
 
-        Value = Convert.ToUInt16(txtFuction.Text)
+        Value = Convert.ToUInt16(txtFunction.Text)
         txtName6.Text = UCase(Convert.ToString(Value, 16))
     End Sub
 
-    Private Sub txtFuction_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtFuction.Validating
+    Private Sub txtFuction_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtFunction.Validating
         Dim rx As Regex = New Regex("^\+?\d{1,9}\s*$")
 
-        If (Not rx.IsMatch(txtFuction.Text)) Then
+        If (Not rx.IsMatch(txtFunction.Text)) Then
             MsgBox("You must type 0 to 255 integer")
-            txtFuction.SelectAll()
+            txtFunction.SelectAll()
             e.Cancel = True
             Exit Sub
         End If
 
-        If (Convert.ToInt32(txtFuction.Text) > 255) Then
+        If (Convert.ToInt32(txtFunction.Text) > 255) Then
             MsgBox("Function range: 0 to 255")
-            txtFuction.SelectAll()
+            txtFunction.SelectAll()
             e.Cancel = True
             Exit Sub
         End If
@@ -339,11 +339,11 @@ Partial Public Class frmConfig
         End If
     End Sub
 
-    Private Sub chkArbitaryAddrCapable_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkArbitaryAddrCapable.CheckedChanged
+    Private Sub chkArbitaryAddrCapable_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkArbitraryAddrCapable.CheckedChanged
         Dim Name16 As UInt16
 
         Name16 = CUShort(Convert.ToInt16(txtName8.Text, 16))
-        If chkArbitaryAddrCapable.Checked Then
+        If chkArbitraryAddrCapable.Checked Then
             Name16 = Name16 Or &H80US
         Else
             Name16 = Name16 And &H7FUS
@@ -390,7 +390,7 @@ Partial Public Class frmConfig
             txtName3.Enabled = False
             txtName2.Enabled = False
             txtName1.Enabled = False
-            txtFuction.Enabled = False
+            txtFunction.Enabled = False
             txtFunctionInstance.Enabled = False
             txtVehicleSystem.Enabled = False
             cmbVehicleSystemInstance.Enabled = False
@@ -398,7 +398,7 @@ Partial Public Class frmConfig
             txtMfgCode.Enabled = False
             cmbECUInstance.Enabled = False
             cmbIndustryGroup.Enabled = False
-            chkArbitaryAddrCapable.Enabled = False
+            chkArbitraryAddrCapable.Enabled = False
             If (cmbCANMode.SelectedIndex = 1) Then
                 dgvInputTable.DataSource = inputData_CAN_11
                 dgvOutputTable.DataSource = outputData_CAN_11
@@ -420,7 +420,7 @@ Partial Public Class frmConfig
             txtName3.Enabled = True
             txtName2.Enabled = True
             txtName1.Enabled = True
-            txtFuction.Enabled = True
+            txtFunction.Enabled = True
             txtFunctionInstance.Enabled = True
             txtVehicleSystem.Enabled = True
             cmbVehicleSystemInstance.Enabled = True
@@ -428,7 +428,7 @@ Partial Public Class frmConfig
             txtMfgCode.Enabled = True
             cmbECUInstance.Enabled = True
             cmbIndustryGroup.Enabled = True
-            chkArbitaryAddrCapable.Enabled = True
+            chkArbitraryAddrCapable.Enabled = True
 
             dgvInputTable.DataSource = inputData_J1939
             dgvOutputTable.DataSource = outputData_J1939

@@ -14,7 +14,7 @@ Partial Public Class frmConfig
     End Sub
 
 
-    Private Function Ove_AddressMaxRange() As Boolean
+    Private Function OverAddressMaxRange() As Boolean
         Dim bOverlapAddress As Boolean = False
         Dim nrows As Integer
         Dim i As Integer
@@ -163,7 +163,7 @@ Partial Public Class frmConfig
             ' The form's values are taken before the file is opened, so that a value that
             ' does not convert leaves no file behind.
             Form2Param()
-            FileNams = figd.FileName
+            FileName = figd.FileName
 
             outStrm = figd.OpenFile
             formatter = New BinaryFormatter()
@@ -233,9 +233,9 @@ Partial Public Class frmConfig
         'Arbitraty capable
         Name8 = Convert.ToUInt16(txtName8.Text, 16)
         If (Name8 And &H80) = &H80 Then
-            chkArbitaryAddrCapable.Checked = True
+            chkArbitraryAddrCapable.Checked = True
         Else
-            chkArbitaryAddrCapable.Checked = False
+            chkArbitraryAddrCapable.Checked = False
         End If
 
         'Industry Group
@@ -251,7 +251,7 @@ Partial Public Class frmConfig
 
         txtName6.Text = Convert.ToString(CommuParam.J1939Name6, 16)
         Name8 = Convert.ToUInt16(txtName6.Text, 16)
-        txtFuction.Text = UCase(Convert.ToString(Name8))
+        txtFunction.Text = UCase(Convert.ToString(Name8))
 
         txtName5.Text = Convert.ToString(CommuParam.J1939Name5, 16)
         Name8 = Convert.ToUInt16(txtName5.Text, 16)
@@ -365,7 +365,7 @@ Partial Public Class frmConfig
         fild.FilterIndex = 0
 
         If fild.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            FileNams = fild.FileName
+            FileName = fild.FileName
 
             inStrm = fild.OpenFile
             Using inStrm
@@ -392,14 +392,14 @@ Partial Public Class frmConfig
 
 
     Private Sub SaveToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles SaveToolStripMenuItem.Click
-        If FileNams = Nothing Then
+        If FileName = Nothing Then
             'show save as dialog
             SaveASToolStripMenuItem_Click(sender, e)
         Else
             ' The form's values are taken before the file is emptied, so that a value that
             ' does not convert leaves the file as it was.
             Form2Param()
-            Dim outStrm As New IO.FileStream(FileNams, FileMode.Create, FileAccess.Write)
+            Dim outStrm As New IO.FileStream(FileName, FileMode.Create, FileAccess.Write)
             Dim formatter As New BinaryFormatter
             'dump objects to disk
 

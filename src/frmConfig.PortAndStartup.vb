@@ -19,7 +19,7 @@ Partial Public Class frmConfig
         StatusProgress.Value = 1
         StatusProgress.Visible = True
         For Count As Integer = 1 To 50
-            StatusLable1.Text = "System is scanning available Com port (1-50) Please wait..."
+            StatusLabel1.Text = "System is scanning available Com port (1-50) Please wait..."
             ConnectBut.Enabled = False
             StatusProgress.Value = Count
             Application.DoEvents()
@@ -41,7 +41,7 @@ Partial Public Class frmConfig
         ConnectBut.Enabled = True
         StatusProgress.Visible = False
 
-        StatusLable1.Text = "COM Closed"
+        StatusLabel1.Text = "COM Closed"
         If portnames.Length <> 0 Then
             MsgBox("Available COM Port:" & vbNewLine & portnames.ToString, MsgBoxStyle.Information, "Get Available COM ports")
 
@@ -64,7 +64,7 @@ Partial Public Class frmConfig
         btnScanAvailableCOM.Enabled = True
         btnScanModbusID.Enabled = False
         SerialPort1.Close()
-        StatusLable1.Text = "COM Closed"
+        StatusLabel1.Text = "COM Closed"
         btnProgram.Enabled = False
         btnProgram2.Enabled = False
         PortNameTextBox.Enabled = True
@@ -131,7 +131,7 @@ Partial Public Class frmConfig
         End Try
         btnScanModbusID.Enabled = True
 
-        StatusLable1.Text = "COM Open"
+        StatusLabel1.Text = "COM Open"
         btnProgram.Enabled = True
         btnProgram2.Enabled = True
         PortNameTextBox.Enabled = False

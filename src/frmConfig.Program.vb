@@ -14,7 +14,7 @@ Partial Public Class frmConfig
         Dim CANIDH13 As Integer
         Dim LoopTime As Integer
         Dim Count_CANIDH13_temp As Integer
-        Dim Found_duplicate_CANIDHI3_c As Boolean
+        Dim Found_duplicate As Boolean
         Dim RequestData() As Byte
         Dim ResponseData() As Byte
         Dim LenReceived As UShort
@@ -63,7 +63,7 @@ Partial Public Class frmConfig
             MsgBox("Please check Yellow Cells which have modbus/Jbus registers address overlapped." & vbNewLine & "Please click De-Highlight button after correct all errors")
             Enter_into_check_overlap_address = True
         End If
-        If Ove_AddressMaxRange() Then
+        If OverAddressMaxRange() Then
             TabMap.SelectedIndex = 1
             MsgBox("Please check Green Cells which have modbus/Jbus registers address range over 2048 from first address." & vbNewLine & "Please click De-Highlight button after correct all errors")
             Enter_into_check_overlap_address = True
@@ -173,14 +173,14 @@ Partial Public Class frmConfig
                 PS_inputs(Count_PS_inputs) = PS
                 Count_PS_inputs += 1
             Else
-                Found_duplicate_CANIDHI3_c = False
+                Found_duplicate = False
                 For Index_Count_PS_inputs As Integer = 0 To Count_PS_inputs - 1
                     If PS = PS_inputs(Index_Count_PS_inputs) Then
-                        Found_duplicate_CANIDHI3_c = True
+                        Found_duplicate = True
                         Exit For
                     End If
                 Next
-                If Found_duplicate_CANIDHI3_c = False Then
+                If Found_duplicate = False Then
                     PS_inputs(Count_PS_inputs) = PS
                     Count_PS_inputs += 1
                 End If
@@ -191,14 +191,14 @@ Partial Public Class frmConfig
                 PF_inputs(Count_PF_inputs) = PF
                 Count_PF_inputs += 1
             Else
-                Found_duplicate_CANIDHI3_c = False
+                Found_duplicate = False
                 For Index_Count_PF_inputs As Integer = 0 To Count_PF_inputs - 1
                     If PF = PF_inputs(Index_Count_PF_inputs) Then
-                        Found_duplicate_CANIDHI3_c = True
+                        Found_duplicate = True
                         Exit For
                     End If
                 Next
-                If Found_duplicate_CANIDHI3_c = False Then
+                If Found_duplicate = False Then
                     PF_inputs(Count_PF_inputs) = PF
                     Count_PF_inputs += 1
                 End If
@@ -209,14 +209,14 @@ Partial Public Class frmConfig
                 CANIDH13_inputs(Count_CANIDH13_inputs) = CANIDH13
                 Count_CANIDH13_inputs += 1
             Else
-                Found_duplicate_CANIDHI3_c = False
+                Found_duplicate = False
                 For Index_Count_CANIDH13_inputs As Integer = 0 To Count_CANIDH13_inputs - 1
                     If CANIDH13 = CANIDH13_inputs(Index_Count_CANIDH13_inputs) Then
-                        Found_duplicate_CANIDHI3_c = True
+                        Found_duplicate = True
                         Exit For
                     End If
                 Next
-                If Found_duplicate_CANIDHI3_c = False Then
+                If Found_duplicate = False Then
                     CANIDH13_inputs(Count_CANIDH13_inputs) = CANIDH13
                     Count_CANIDH13_inputs += 1
                 End If
@@ -273,16 +273,16 @@ Partial Public Class frmConfig
                 PS_outputs(Count_PS_outputs) = PS
                 Count_PS_outputs += 1
             Else
-                Found_duplicate_CANIDHI3_c = False
+                Found_duplicate = False
 
                 For Index_Count_PS_outputs As Integer = 0 To Count_PS_outputs - 1
                     If PS = PS_outputs(Index_Count_PS_outputs) Then
-                        Found_duplicate_CANIDHI3_c = True
+                        Found_duplicate = True
                         Exit For
                     End If
                 Next
 
-                If Found_duplicate_CANIDHI3_c = False Then
+                If Found_duplicate = False Then
                     PS_outputs(Count_PS_outputs) = PS
                     Count_PS_outputs += 1
                 End If
@@ -293,17 +293,17 @@ Partial Public Class frmConfig
                 PF_outputs(Count_PF_outputs) = PF
                 Count_PF_outputs += 1
             Else
-                Found_duplicate_CANIDHI3_c = False
+                Found_duplicate = False
                 For Index_Count_PF_outputs As Integer = 0 To Count_PF_outputs - 1
 
                     If PF = PF_outputs(Index_Count_PF_outputs) Then
-                        Found_duplicate_CANIDHI3_c = True
+                        Found_duplicate = True
                         Exit For
                     End If
 
                 Next
 
-                If Found_duplicate_CANIDHI3_c = False Then
+                If Found_duplicate = False Then
                     PF_outputs(Count_PF_outputs) = PF
                     Count_PF_outputs += 1
                 End If
@@ -314,16 +314,16 @@ Partial Public Class frmConfig
                 CANIDH13_outputs(Count_CANIDH13_outputs) = CANIDH13
                 Count_CANIDH13_outputs += 1
             Else
-                Found_duplicate_CANIDHI3_c = False
+                Found_duplicate = False
                 For Index_Count_CANIDH13_outputs As Integer = 0 To Count_CANIDH13_outputs - 1
 
                     If CANIDH13 = CANIDH13_outputs(Index_Count_CANIDH13_outputs) Then
-                        Found_duplicate_CANIDHI3_c = True
+                        Found_duplicate = True
                         Exit For
                     End If
                 Next
 
-                If Found_duplicate_CANIDHI3_c = False Then
+                If Found_duplicate = False Then
                     CANIDH13_outputs(Count_CANIDH13_outputs) = CANIDH13
                     Count_CANIDH13_outputs += 1
                 End If

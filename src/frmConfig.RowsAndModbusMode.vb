@@ -285,7 +285,7 @@ Partial Public Class frmConfig
         End Select
     End Sub
 
-    Private Sub cmbModbusCurrentMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbCurrentModbusMode.SelectedIndexChanged
+    Private Sub cmbCurrentModbusMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbCurrentModbusMode.SelectedIndexChanged
         If Me.cmbCurrentModbusMode.SelectedIndex = 0 Then
             ' Values above 247 and below 1, and text that is not a number, are rejected for mode
             ' index 0. The text is reset to 247 and selected for editing.
@@ -302,7 +302,7 @@ Partial Public Class frmConfig
     ''' modes consistent with the new addressing. CommuParam.RS485NewMode holds the mode the tables
     ''' use: picking that mode again, or Param2Form setting a loaded file's mode, leaves them as they are.
     ''' </summary>
-    Private Sub cmbModbusNewMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbNewModbusMode.SelectedIndexChanged
+    Private Sub cmbNewModbusMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbNewModbusMode.SelectedIndexChanged
         Dim addr As Integer
         Dim i As Integer
 

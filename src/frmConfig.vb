@@ -10,7 +10,7 @@ Partial Public Class frmConfig
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents txtFuction As System.Windows.Forms.TextBox
+    Friend WithEvents txtFunction As System.Windows.Forms.TextBox
     Friend WithEvents btnDefault As System.Windows.Forms.Button
     Friend WithEvents btnProgram As System.Windows.Forms.Button
     Friend WithEvents chkEnableAddressClaim As System.Windows.Forms.CheckBox
@@ -66,7 +66,7 @@ Partial Public Class frmConfig
     ''' A class-level String defaults to Nothing, not "", until a file name is assigned. Check with
     ''' String.IsNullOrEmpty rather than comparing to "".
     ''' </summary>
-    Dim FileNams As String
+    Dim FileName As String
 
     ''' <summary>
     ''' Stays Nothing until something assigns it, so dereferencing it before then throws

@@ -19,7 +19,7 @@ Public Class EditingJobsTests
                     Assert.True(h.Enter("txtName3", "A3"))
                     Assert.True(h.Enter("txtFunctionInstance", "17"))
                 End Sub)
-            Assert.True(CType(h.Item("chkArbitaryAddrCapable"), CheckBox).Checked)
+            Assert.True(CType(h.Item("chkArbitraryAddrCapable"), CheckBox).Checked)
             Assert.Equal(6, h.Index("cmbIndustryGroup"))
             Assert.Equal(5, h.Index("cmbVehicleSystemInstance"))
             ' 1234 = &H9A << 3 Or 2: byte 4 is &H9A; byte 3 takes 2 in its top 3 bits.
@@ -32,7 +32,7 @@ Public Class EditingJobsTests
             Assert.Equal("88", h.Text("txtName5"))
             h.Choose("cmbVehicleSystemInstance", 9)
             h.Choose("cmbECUInstance", 3)
-            CType(h.Item("chkArbitaryAddrCapable"), CheckBox).Checked = False
+            CType(h.Item("chkArbitraryAddrCapable"), CheckBox).Checked = False
             Assert.Equal("69", h.Text("txtName8"))
             Assert.Equal("8B", h.Text("txtName5"))
             Assert.Equal({"You must type HEX byte", "You must type HEX byte", "Function Instance range: 0 to 31"}, answers)
@@ -48,7 +48,7 @@ Public Class EditingJobsTests
                     Assert.True(h.Enter("PortNameTextBox", "com12"))
                     Assert.False(h.Enter("txtCurrentModbusAddr", "250"))
                     Assert.False(h.Enter("txtCurrentModbusAddr", "123456"))
-                    Assert.False(h.Enter("txtFuction", "1234567"))
+                    Assert.False(h.Enter("txtFunction", "1234567"))
                     Assert.False(h.Enter("txtNewModbusAddr", "0"))
                     Assert.False(h.Enter("txtJ1939Address", "254"))
                     Assert.True(h.Enter("txtJ1939Address", "253"))
@@ -80,7 +80,7 @@ Public Class EditingJobsTests
             h.Choose("cmbCANMode", 0)
             Assert.Same(h.Table("inputData_J1939"), h.Grid("dgvInputTable").DataSource)
             Assert.Same(h.Table("outputData_J1939"), h.Grid("dgvOutputTable").DataSource)
-            Assert.True(CType(h.Item("chkArbitaryAddrCapable"), Control).Enabled)
+            Assert.True(CType(h.Item("chkArbitraryAddrCapable"), Control).Enabled)
             Assert.False(CType(h.Item("cmbCANEndian"), Control).Enabled)
             Assert.Equal(0, h.Index("cmbCANEndian"))
         End Using

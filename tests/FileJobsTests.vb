@@ -21,7 +21,7 @@ Public Class FileJobsTests
             Assert.Equal("17", h.Text("txtCurrentModbusAddr"))
             Assert.Equal(4, h.Index("cmbRS485BaudRate"))
             Assert.Equal(1, h.Index("cmbCANMode"))
-            Assert.True(CType(h.Item("chkArbitaryAddrCapable"), CheckBox).Checked)
+            Assert.True(CType(h.Item("chkArbitraryAddrCapable"), CheckBox).Checked)
             Dim grid = CType(h.Item("dgvInputTable"), DataGridView)
             Assert.Same(h.Table("inputData_CAN_11"), grid.DataSource)
             Assert.Equal(30100, h.Table("inputData_CAN_11").Rows(0)(0))

@@ -31,14 +31,14 @@ Public Class SerialJobsTests
             Assert.Equal(19200, Port(h).BaudRate)
             Assert.Equal(Parity.Even, Port(h).Parity)
             Assert.Equal(StopBits.Two, Port(h).StopBits)
-            Assert.Equal("COM Open", CType(h.Item("StatusLable1"), ToolStripItem).Text)
+            Assert.Equal("COM Open", CType(h.Item("StatusLabel1"), ToolStripItem).Text)
             Assert.False(CType(h.Item("ConnectBut"), Button).Enabled)
             Assert.True(CType(h.Item("btnProgram"), Button).Enabled)
             Assert.False(CType(h.Item("PortNameTextBox"), TextBox).Enabled)
 
             h.Click("DisconnectBut")
             Assert.False(Port(h).IsOpen)
-            Assert.Equal("COM Closed", CType(h.Item("StatusLable1"), ToolStripItem).Text)
+            Assert.Equal("COM Closed", CType(h.Item("StatusLabel1"), ToolStripItem).Text)
             Assert.True(CType(h.Item("ConnectBut"), Button).Enabled)
             Assert.True(CType(h.Item("PortNameTextBox"), TextBox).Enabled)
 
