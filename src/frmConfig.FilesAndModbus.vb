@@ -153,19 +153,19 @@ Partial Public Class frmConfig
     End Sub
     Private Sub SaveASToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles SaveASToolStripMenuItem.Click
 
-        Dim figd As New SaveFileDialog
+        Dim saveDialog As New SaveFileDialog
         Dim outStrm As IO.FileStream
         Dim formatter As BinaryFormatter
 
-        figd.Filter = "Config File(*.cfg)|*.cfg"
-        figd.FilterIndex = 0
-        If figd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+        saveDialog.Filter = "Config File(*.cfg)|*.cfg"
+        saveDialog.FilterIndex = 0
+        If saveDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' The form's values are taken before the file is opened, so that a value that
             ' does not convert leaves no file behind.
             Form2Param()
-            FileName = figd.FileName
+            FileName = saveDialog.FileName
 
-            outStrm = figd.OpenFile
+            outStrm = saveDialog.OpenFile
             formatter = New BinaryFormatter()
             'next, write objects to disk with the serialize method of
             'BinaryFormatter, then close stream
@@ -228,74 +228,74 @@ Partial Public Class frmConfig
         chkEnableAddressClaim.Checked = CommuParam.EnableJ1939AdrClaim
         '4.3 J1939 Name 8->1
         txtName8.Text = Convert.ToString(CommuParam.J1939Name8, 16)
-        Dim Name8 As UInt16
-        Dim MSBName8 As UInt16
-        'Arbitraty capable
-        Name8 = Convert.ToUInt16(txtName8.Text, 16)
-        If (Name8 And &H80) = &H80 Then
+        Dim NameField As UInt16
+        Dim Name3Byte As UInt16
+        'Arbitrary capable
+        NameField = Convert.ToUInt16(txtName8.Text, 16)
+        If (NameField And &H80) = &H80 Then
             chkArbitraryAddrCapable.Checked = True
         Else
             chkArbitraryAddrCapable.Checked = False
         End If
 
         'Industry Group
-        cmbIndustryGroup.SelectedIndex = (Name8 >> 4) And 7
+        cmbIndustryGroup.SelectedIndex = (NameField >> 4) And 7
 
         'Vehicle System Instance
-        cmbVehicleSystemInstance.SelectedIndex = Name8 And 15
+        cmbVehicleSystemInstance.SelectedIndex = NameField And 15
 
         txtName7.Text = Convert.ToString(CommuParam.J1939Name7, 16)
-        Name8 = Convert.ToUInt16(txtName7.Text, 16)
-        Name8 = Name8 >> 1
-        txtVehicleSystem.Text = UCase(Convert.ToString(Name8))
+        NameField = Convert.ToUInt16(txtName7.Text, 16)
+        NameField = NameField >> 1
+        txtVehicleSystem.Text = UCase(Convert.ToString(NameField))
 
         txtName6.Text = Convert.ToString(CommuParam.J1939Name6, 16)
-        Name8 = Convert.ToUInt16(txtName6.Text, 16)
-        txtFunction.Text = UCase(Convert.ToString(Name8))
+        NameField = Convert.ToUInt16(txtName6.Text, 16)
+        txtFunction.Text = UCase(Convert.ToString(NameField))
 
         txtName5.Text = Convert.ToString(CommuParam.J1939Name5, 16)
-        Name8 = Convert.ToUInt16(txtName5.Text, 16)
-        txtFunctionInstance.Text = UCase(Convert.ToString(Name8 >> 3))
-        cmbECUInstance.SelectedIndex = Name8 And 7
+        NameField = Convert.ToUInt16(txtName5.Text, 16)
+        txtFunctionInstance.Text = UCase(Convert.ToString(NameField >> 3))
+        cmbECUInstance.SelectedIndex = NameField And 7
 
         txtName4.Text = Convert.ToString(CommuParam.J1939Name4, 16)
-        Name8 = Convert.ToUInt16(txtMfgCode.Text)
-        Name8 = Name8 And 7
-        Name8 = Name8 Or (Convert.ToUInt16(txtName4.Text, 16) << 3)
-        txtMfgCode.Text = UCase(Convert.ToString(Name8))
+        NameField = Convert.ToUInt16(txtMfgCode.Text)
+        NameField = NameField And 7
+        NameField = NameField Or (Convert.ToUInt16(txtName4.Text, 16) << 3)
+        txtMfgCode.Text = UCase(Convert.ToString(NameField))
 
         txtName3.Text = Convert.ToString(CommuParam.J1939Name3, 16)
-        MSBName8 = Convert.ToUInt16(txtName3.Text, 16)
-        Dim LoName8 As UInt16
-        LoName8 = Convert.ToUInt16(txtMfgCode.Text)
-        LoName8 = LoName8 And &HFF8
-        LoName8 = LoName8 Or MSBName8 >> 5
-        txtMfgCode.Text = Convert.ToString(LoName8)
+        Name3Byte = Convert.ToUInt16(txtName3.Text, 16)
+        Dim NamePart As UInt16
+        NamePart = Convert.ToUInt16(txtMfgCode.Text)
+        NamePart = NamePart And &HFF8
+        NamePart = NamePart Or Name3Byte >> 5
+        txtMfgCode.Text = Convert.ToString(NamePart)
 
-        Dim SSA As UInt32
+        Dim Identity As UInt32
         'Identity
-        SSA = Convert.ToUInt32(txtIdentity.Text)
-        SSA = SSA And &HFFFF&
-        Dim MSB As UInt32
-        MSB = MSBName8 And &H1F
-        SSA = SSA Or (MSB << 16)
-        txtIdentity.Text = Convert.ToString(SSA)
+        Identity = Convert.ToUInt32(txtIdentity.Text)
+        Identity = Identity And &HFFFF&
+        Dim IdentityHigh As UInt32
+        IdentityHigh = Name3Byte And &H1F
+        Identity = Identity Or (IdentityHigh << 16)
+        txtIdentity.Text = Convert.ToString(Identity)
 
 
         txtName2.Text = Convert.ToString(CommuParam.J1939Name2, 16)
-        SSA = Convert.ToUInt32(txtIdentity.Text)
-        SSA = SSA And &H1F00FF
-        LoName8 = Convert.ToUInt16(txtName2.Text, 16)
-        LoName8 = LoName8 << 8
-        SSA = SSA Or LoName8
-        txtIdentity.Text = Convert.ToString(SSA)
+        Identity = Convert.ToUInt32(txtIdentity.Text)
+        Identity = Identity And &H1F00FF
+        NamePart = Convert.ToUInt16(txtName2.Text, 16)
+        NamePart = NamePart << 8
+        Identity = Identity Or NamePart
+        txtIdentity.Text = Convert.ToString(Identity)
 
         txtName1.Text = Convert.ToString(CommuParam.J1939Name1, 16)
-        SSA = Convert.ToUInt32(txtIdentity.Text)
-        SSA = SSA And &H1FFF00
-        LoName8 = Convert.ToUInt16(txtName1.Text, 16)
-        SSA = SSA Or LoName8
-        txtIdentity.Text = Convert.ToString(SSA)
+        Identity = Convert.ToUInt32(txtIdentity.Text)
+        Identity = Identity And &H1FFF00
+        NamePart = Convert.ToUInt16(txtName1.Text, 16)
+        Identity = Identity Or NamePart
+        txtIdentity.Text = Convert.ToString(Identity)
 
         'CAN packet Inut/output
         Select Case cmbCANMode.SelectedIndex
@@ -356,18 +356,18 @@ Partial Public Class frmConfig
         CommuParam.J1939Name1 = Convert.ToInt32(txtName1.Text, 16)
     End Sub
     Private Sub OpenToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles OpenToolStripMenuItem.Click
-        Dim fild As New OpenFileDialog
+        Dim openDialog As New OpenFileDialog
         Dim inStrm As IO.FileStream
         Dim formatter As BinaryFormatter
 
 
-        fild.Filter = "Config File(*.cfg)|*.cfg"
-        fild.FilterIndex = 0
+        openDialog.Filter = "Config File(*.cfg)|*.cfg"
+        openDialog.FilterIndex = 0
 
-        If fild.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            FileName = fild.FileName
+        If openDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            FileName = openDialog.FileName
 
-            inStrm = fild.OpenFile
+            inStrm = openDialog.OpenFile
             Using inStrm
 
                 formatter = New BinaryFormatter() With {.Binder = New CfgBinder}
@@ -425,7 +425,7 @@ Partial Public Class frmConfig
     Private Sub btnScanModbusID_Click(sender As System.Object, e As System.EventArgs) Handles btnScanModbusID.Click
         Dim RegLen As UInt16
         Dim pRegID As Integer
-        Dim ProgresValue As Integer
+        Dim ProgressMaximum As Integer
         Dim bfound As Boolean
 
         DisconnectBut.Enabled = False
@@ -433,7 +433,7 @@ Partial Public Class frmConfig
         btnProgram.Enabled = False
         btnProgram2.Enabled = False
 
-        ProgresValue = StatusProgress.Maximum
+        ProgressMaximum = StatusProgress.Maximum
         StatusProgress.Maximum = 255
         StatusProgress.Value = 1
         StatusProgress.Visible = True
@@ -504,7 +504,7 @@ Partial Public Class frmConfig
 
         SerialPort1.StopBits = IIf(cmbStopbits.SelectedIndex = 0, StopBits.One, StopBits.Two)
         StatusProgress.Visible = False
-        StatusProgress.Maximum = ProgresValue
+        StatusProgress.Maximum = ProgressMaximum
         DisconnectBut.Enabled = True
         btnProgram.Enabled = True
         btnProgram2.Enabled = True
@@ -515,13 +515,13 @@ Partial Public Class frmConfig
         Dim uchCRCHi As Byte = &HFFS 'high CRC byte initialization
         Dim uchCRCLo As Byte = &HFFS 'low CRC byte initialization
         Dim uIndex As Byte            'will index into CRC lookup Table
-        Dim pushDst As UInt16
+        Dim dataIndex As UInt16
 
-        pushDst = 0
+        dataIndex = 0
         Do While (length > 0) '  pass through message buffer
             length = length - 1
-            uIndex = uchCRCLo Xor data(pushDst)
-            pushDst = pushDst + 1
+            uIndex = uchCRCLo Xor data(dataIndex)
+            dataIndex = dataIndex + 1
             uchCRCLo = uchCRCHi Xor CRCTableHi(uIndex)  'calculate the CRC
             uchCRCHi = CRCTableLo(uIndex)
         Loop
