@@ -125,7 +125,7 @@ Partial Public Class frmConfig
         ValueSub = ValueSub And &H7US
         Value = Convert.ToUInt16(txtName4.Text, 16)
         Value = Value << 3
-        Value = CUShort(ValueSub Or Value)
+        Value = ValueSub Or Value
         txtMfgCode.Text = UCase(Convert.ToString(Value))
     End Sub
 
@@ -137,7 +137,7 @@ Partial Public Class frmConfig
 
         ValueSub = Convert.ToUInt16(txtMfgCode.Text)
         ValueSub = ValueSub And &HFF8US
-        ValueSub = CUShort(ValueSub Or (Value >> 5))
+        ValueSub = ValueSub Or (Value >> 5)
         txtMfgCode.Text = Convert.ToString(ValueSub)
 
         Dim ValueSub32 As UInt32
@@ -146,7 +146,7 @@ Partial Public Class frmConfig
         ValueSub32 = ValueSub32 And &HFFFFUL
         Temp = CUInt(Value And &H1F)
         Temp = Temp << 16
-        ValueSub32 = CUInt(ValueSub32 Or Temp)
+        ValueSub32 = ValueSub32 Or Temp
         txtIdentity.Text = Convert.ToString(ValueSub32)
     End Sub
 
@@ -316,7 +316,7 @@ Partial Public Class frmConfig
 
         ValueSub = Convert.ToUInt16(txtName3.Text, 16)
         ValueSub = ValueSub And &H1FUS
-        Name16 = CUShort((Name16 << 5) And &HE0US)
+        Name16 = (Name16 << 5) And &HE0US
         Name16 = Name16 Or ValueSub
         txtName3.Text = UCase(Convert.ToString(Name16, 16))
     End Sub
@@ -371,7 +371,7 @@ Partial Public Class frmConfig
         Dim Name16 As UInt16
 
         Name16 = Convert.ToUInt16(txtName5.Text, 16)
-        Name16 = CUShort(Name16 And &HF8US)
+        Name16 = Name16 And &HF8US
         Name16 = CUShort(Name16 Or cmbECUInstance.SelectedIndex)
         txtName5.Text = UCase(Convert.ToString(Name16, 16))
     End Sub
@@ -456,7 +456,7 @@ Partial Public Class frmConfig
             CommuParam.RS485Baudrate = cmbRS485BaudRate.SelectedIndex
             CommuParam.Parity = ParityComboBox.SelectedIndex
             CommuParam.StopBit = cmbStopbits.SelectedIndex
-            CommuParam.CurrentAddr = CInt(Convert.ToString(txtCurrentModbusAddr.Text))
+            CommuParam.CurrentAddr = CInt(txtCurrentModbusAddr.Text)
             CommuParam.ComPort = PortNameTextBox.Text
             CommuParam.RS485Mode = cmbCurrentModbusMode.SelectedIndex
 

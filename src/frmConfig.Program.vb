@@ -399,7 +399,7 @@ Partial Public Class frmConfig
                 ' A row ends at DataLength - 1 + column 1, and the slot keeps the largest end
                 ' found. Example: DataLength 3 and column 1 = 4 give 6. Here DataLength is read
                 ' from the same column that DatalenHighByte reads in the register pass.
-                PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length = IIf(PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length > (CInt(DataLength) - 1 + CInt(view_inputs_PGN(i)(1))), PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length, (CInt(DataLength) - 1 + CInt(view_inputs_PGN(i)(1))))
+                PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length = IIf(PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length > (DataLength - 1 + CInt(view_inputs_PGN(i)(1))), PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length, (DataLength - 1 + CInt(view_inputs_PGN(i)(1))))
 
                 ' A stored nonzero tick is only ever lowered, and a zero LoopTime never replaces
                 ' it. A stored zero is overwritten by the next row's LoopTime, even if that is
@@ -414,7 +414,7 @@ Partial Public Class frmConfig
                     PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).UpdateTick = LoopTime
                 End If
             Else
-                PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length = CInt(DataLength) - 1 + CInt(view_inputs_PGN(i)(1))
+                PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length = DataLength - 1 + CInt(view_inputs_PGN(i)(1))
                 ' PGNTick_index numbers distinct IDs 0, 1, 2 and so on in view order, and
                 ' PGNInfo_input_index_fromTick maps each number back to its slot.
                 ' Count_PGN20_inputs is a local, so the numbering restarts at 0 on every click.
@@ -763,7 +763,7 @@ Partial Public Class frmConfig
                 ' Raw CAN outputs merge Length as the inputs do. J1939 outputs merge only the low
                 ' 12 bits, leaving bits 12 to 14 untouched.
                 If cmbCANMode.SelectedIndex <> 0 Then
-                    PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length = IIf(PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length > (CInt(DataLength) - 1 + CInt(view_outputs_PGN(i)(1))), PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length, (CInt(DataLength) - 1 + CInt(view_outputs_PGN(i)(1))))
+                    PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length = IIf(PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length > (DataLength - 1 + CInt(view_outputs_PGN(i)(1))), PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length, (DataLength - 1 + CInt(view_outputs_PGN(i)(1))))
                 Else
                     ''J1939
 
@@ -772,7 +772,7 @@ Partial Public Class frmConfig
                     ' from the first row of this ID.
                     Signed_LSB_Byte = (Temp And &HFFF)
 
-                    Signed_LSB_Byte = IIf(Signed_LSB_Byte > (CInt(DataLength) - 1 + CInt(view_outputs_PGN(i)(1))), Signed_LSB_Byte, (CInt(DataLength) - 1 + CInt(view_outputs_PGN(i)(1))))
+                    Signed_LSB_Byte = IIf(Signed_LSB_Byte > (DataLength - 1 + CInt(view_outputs_PGN(i)(1))), Signed_LSB_Byte, (DataLength - 1 + CInt(view_outputs_PGN(i)(1))))
                     Temp = Temp And &H7000
                     PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length = Temp Or Signed_LSB_Byte
                 End If
