@@ -23,13 +23,13 @@ Partial Public Class frmConfig
         Dim IndexFound, IndexFound_PF, IndexFound_PS As Integer
         Dim DataLength As Integer
         Dim DatalenHighByte As Integer
-        Dim SA, CANID As Integer
+        Dim Priority, CANID As Integer
         Dim Same_Uniq_ID_Input_Output_Table As Boolean
         Dim num_of_regs_high As Integer
         Dim Invert_PS_num, Invert_PF_num As Integer
         Dim Temp As Short
         Dim Modbus_Address As UShort
-        Dim Signed_LSB_Byte As Short
+        Dim LengthLowBits As Short
         Dim Count_PGN20_inputs, Count_PGN20Data_input_index As Integer
         Dim Count_PGN5_outputs, Count_PGN5Data_output_index As Integer
         Dim Program_Finished As Boolean
@@ -736,7 +736,7 @@ Partial Public Class frmConfig
                     LoopTime = CInt(view_outputs_PGN(i)(5))
                     DataLength = CInt(view_outputs_PGN(i)(6))
 
-                    SA = CInt(view_outputs_PGN(i)(3))
+                    Priority = CInt(view_outputs_PGN(i)(3))
                 Case 1
                     PS = ID And &HFF
                     PF = (ID >> 8) And &HFF
@@ -770,11 +770,11 @@ Partial Public Class frmConfig
                     Temp = (PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length)
                     ' Only the low 12 bits take part in the maximum. Bits 12 to 14 keep the value
                     ' from the first row of this ID.
-                    Signed_LSB_Byte = (Temp And &HFFF)
+                    LengthLowBits = (Temp And &HFFF)
 
-                    Signed_LSB_Byte = IIf(Signed_LSB_Byte > (DataLength - 1 + CInt(view_outputs_PGN(i)(1))), Signed_LSB_Byte, (DataLength - 1 + CInt(view_outputs_PGN(i)(1))))
+                    LengthLowBits = IIf(LengthLowBits > (DataLength - 1 + CInt(view_outputs_PGN(i)(1))), LengthLowBits, (DataLength - 1 + CInt(view_outputs_PGN(i)(1))))
                     Temp = Temp And &H7000
-                    PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length = Temp Or Signed_LSB_Byte
+                    PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length = Temp Or LengthLowBits
                 End If
 
                 ' Same UpdateTick rule as for inputs: the smallest nonzero LoopTime wins, and a
@@ -791,11 +791,11 @@ Partial Public Class frmConfig
                     ' For J1939, the low three bits of column 3 go to bits 12 to 14 of Length and
                     ' the end offset goes to the low 12 bits. Example: column 3 = 5, DataLength 1
                     ' and column 1 = 8 give &H5000 + 8 = &H5008.
-                    PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length = (((SA) And &H7) << 12)
+                    PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length = ((Priority And &H7) << 12)
 
                     PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length + DataLength - 1 + CInt(view_outputs_PGN(i)(1))
                 Else
-                    PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length = CInt(DataLength - 1 + CInt(view_outputs_PGN(i)(1)))
+                    PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).Length = DataLength - 1 + CInt(view_outputs_PGN(i)(1))
                 End If
 
                 ' Tick numbers for outputs work the same way, with PGNInfo_output_index_fromTick
@@ -879,7 +879,7 @@ Partial Public Class frmConfig
                     PF = (ID >> 8) And &HFF
                     CANIDH13 = (ID >> 16) And &H3 ''include priority and  reserved bit
                     DatalenHighByte = CInt(view_outputs(i)(6))
-                    SA = CInt(view_outputs(i)(3))
+                    Priority = CInt(view_outputs(i)(3))
                 Case 1
                     PS = ID And &HFF
                     PF = (ID >> 8) And &HFF
