@@ -27,6 +27,7 @@ Partial Public Class frmConfig
         Dim Same_Uniq_ID_Input_Output_Table As Boolean
         Dim num_of_regs_high As Integer
         Dim Invert_PS_num, Invert_PF_num As Integer
+        Dim ProgressMaximum As Integer
         Dim Temp As Short
         Dim Modbus_Address As UShort
         Dim LengthLowBits As Short
@@ -1061,9 +1062,9 @@ Partial Public Class frmConfig
 
         '''''''''''''Start to program ARM'''''''''''''''''''''''''''''''''''''''''''''''
 
-        Invert_PS_num = StatusProgress.Maximum
-        ' Invert_PS_num is not used again after the reverse tables, so it keeps the bar's previous
-        ' Maximum until the exit label restores it. The new Maximum is 29 frames × 2048 bytes.
+        ProgressMaximum = StatusProgress.Maximum
+        ' The exit label restores the bar's previous Maximum. The new Maximum is 29 frames × 2048
+        ' bytes.
         StatusProgress.Maximum = (29) * 2048
         StatusProgress.Value = 1
         StatusProgress.Visible = True
@@ -2743,8 +2744,8 @@ ExitAndEnableButton:
         ' failures where the port was not reopened.
         SerialPort1.StopBits = IIf(cmbStopbits.SelectedIndex = 0, IO.Ports.StopBits.One, IO.Ports.StopBits.Two)
         StatusProgress.Visible = False
-        ' Restores the Maximum saved in Invert_PS_num before the 29-frame run.
-        StatusProgress.Maximum = Invert_PS_num
+        ' Restores the Maximum saved before the 29-frame run.
+        StatusProgress.Maximum = ProgressMaximum
     End Sub
 #End Region
 
