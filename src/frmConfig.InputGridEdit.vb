@@ -1,7 +1,3 @@
-Imports System.IO.Ports
-Imports Microsoft.VisualBasic.Strings
-Imports System.Runtime.InteropServices
-
 Partial Public Class frmConfig
     Inherits System.Windows.Forms.Form
 

@@ -1,8 +1,3 @@
-Imports System.Windows.Forms
-Imports System.IO
-Imports System.IO.Ports
-Imports System.Runtime.InteropServices
-Imports Microsoft.Win32.SafeHandles
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class frmConfig
     Inherits System.Windows.Forms.Form
