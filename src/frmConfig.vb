@@ -52,28 +52,22 @@ Partial Public Class frmConfig
     Private inputData_CAN_29 As New DataTable
     Private outputData_CAN_29 As New DataTable
     ''' <summary>
-    ''' Starts False and is only set elsewhere. It does not become True by itself when the form
-    ''' finishes construction.
+    ''' Set at the end of Load; from then on a change of CAN mode sorts the grids it shows.
     ''' </summary>
     Private LoadDone As Boolean = False
 #Region " File save and load"
     ''' <summary>
-    ''' A class-level String defaults to Nothing, not "", until a file name is assigned. Check with
-    ''' String.IsNullOrEmpty rather than comparing to "".
+    ''' The .cfg file last opened or saved as; until there is one, Save asks for a name.
     ''' </summary>
     Dim FileName As String
 
     ''' <summary>
-    ''' Stays Nothing until something assigns it, so dereferencing it before then throws
-    ''' NullReferenceException.
+    ''' The window's settings as they are saved and programmed; Load makes it.
     ''' </summary>
     Dim CommuParam As ParameterCOM = Nothing
 
 
 
-    ''' <summary>
-    ''' At class level, Dim is equivalent to Private, matching the explicitly Private fields above.
-    ''' </summary>
     Dim Count_PF_inputs As Byte
     ''' <summary>
     ''' In VB, (256) declares 257 elements with indices 0 through 256, so every Byte value 0 to 255
@@ -118,10 +112,6 @@ Partial Public Class frmConfig
     Dim InputRegister(2048) As InputRegister_type
 
 
-    ''' <summary>
-    ''' Counts are Short and start at 0. Short tops out at 32767, which comfortably covers the
-    ''' largest array here (2049 entries).
-    ''' </summary>
     Dim Count_PGNInfo_inputs As Short
     Dim Count_PGNInfo_outputs As Short
     Dim Count_OutputRegister As Short
@@ -129,8 +119,8 @@ Partial Public Class frmConfig
     Dim CheckSum As UInt16
 
     ''' <summary>
-    ''' Typed Short rather than Byte like the forward arrays, so entries can hold values outside 0
-    ''' to 255.
+    ''' The reverse tables: for each value, its position in the list of that value's kind, or -1
+    ''' when the list does not hold it.
     ''' </summary>
     Dim Invert_PF_inputs(256) As Short
     Dim Invert_PS_inputs(256) As Short
@@ -197,10 +187,6 @@ Partial Public Class frmConfig
 
 #End Region
 
-    ''' <summary>
-    ''' InitializeComponent must run first. Every WithEvents control field above is Nothing until it
-    ''' does.
-    ''' </summary>
     Public Sub New()
         InitializeComponent()
     End Sub
@@ -208,16 +194,11 @@ Partial Public Class frmConfig
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        ' The Finally guarantees that MyBase.Dispose runs even if disposing the component
-        ' container throws.
         Try
-            ' components stays Nothing when the designer added no container-owned components, so
-            ' it is checked before use.
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
         Finally
-            ' Base disposal runs last, after the owned components are released.
             MyBase.Dispose(disposing)
         End Try
     End Sub
