@@ -15,7 +15,7 @@ Partial Public Class frmConfig
 
 
     Private Function OverAddressMaxRange() As Boolean
-        Dim bOverlapAddress As Boolean = False
+        Dim bOverRange As Boolean = False
         Dim nrows As Integer
         Dim i As Integer
         Dim dgvTable As DataGridView
@@ -27,7 +27,7 @@ Partial Public Class frmConfig
                 If CInt(dgvTable.Rows(i).Cells(0).Value) + CInt(dgvTable.Rows(i).Cells(1).Value) \ 2 - CInt(dgvTable.Rows(0).Cells(0).Value) > 2048 Then
 
                     dgvTable.Rows(i).Cells(0).Style.BackColor = Color.LightGreen
-                    bOverlapAddress = True
+                    bOverRange = True
                 End If
             Next
         End If
@@ -38,12 +38,12 @@ Partial Public Class frmConfig
             For i = 1 To nrows - 2
                 If CInt(dgvTable.Rows(i).Cells(0).Value) + CInt(dgvTable.Rows(i).Cells(1).Value) \ 2 - CInt(dgvTable.Rows(0).Cells(0).Value) > 2048 Then
                     dgvTable.Rows(i).Cells(0).Style.BackColor = Color.LightGreen
-                    bOverlapAddress = True
+                    bOverRange = True
                 End If
             Next
         End If
 
-        Return bOverlapAddress
+        Return bOverRange
     End Function
 
     Private Function OverlapModbusAddress() As Boolean

@@ -167,8 +167,8 @@ Partial Public Class frmConfig
 
     Private Sub frmConfig_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        Dim cIndex As DataGridViewColumn
-        Dim cIndex2 As DataGridViewColumn
+        Dim inputColumn As DataGridViewColumn
+        Dim outputColumn As DataGridViewColumn
 
         cmbStopbits.SelectedIndex = 0
         cmbNewStopbits.SelectedIndex = 0
@@ -259,12 +259,12 @@ Partial Public Class frmConfig
         dgvOutputTable.DataSource = outputData_J1939
 
         'disable sorting with a click on header
-        For Each cIndex In dgvInputTable.Columns
-            cIndex.SortMode = DataGridViewColumnSortMode.NotSortable
+        For Each inputColumn In dgvInputTable.Columns
+            inputColumn.SortMode = DataGridViewColumnSortMode.NotSortable
         Next
 
-        For Each cIndex2 In dgvOutputTable.Columns
-            cIndex2.SortMode = DataGridViewColumnSortMode.NotSortable
+        For Each outputColumn In dgvOutputTable.Columns
+            outputColumn.SortMode = DataGridViewColumnSortMode.NotSortable
         Next
 
         'sort rows by the first column

@@ -22,7 +22,7 @@ Partial Public Class frmConfig
         Dim view_outputs, view_outputs_PGN As DataView
         Dim IndexFound, IndexFound_PF, IndexFound_PS As Integer
         Dim DataLength As Integer
-        Dim DatalenHighByte As Integer
+        Dim DataPosition As Integer
         Dim Priority, CANID As Integer
         Dim Same_Uniq_ID_Input_Output_Table As Boolean
         Dim num_of_regs_high As Integer
@@ -399,7 +399,7 @@ Partial Public Class frmConfig
             If PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length <> -1 Then
                 ' A row ends at DataLength - 1 + column 1, and the slot keeps the largest end
                 ' found. Example: DataLength 3 and column 1 = 4 give 6. Here DataLength is read
-                ' from the same column that DatalenHighByte reads in the register pass.
+                ' from the same column that DataPosition reads in the register pass.
                 PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length = IIf(PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length > (DataLength - 1 + CInt(view_inputs_PGN(i)(1))), PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).Length, (DataLength - 1 + CInt(view_inputs_PGN(i)(1))))
 
                 ' A stored nonzero tick is only ever lowered, and a zero LoopTime never replaces
@@ -494,19 +494,19 @@ Partial Public Class frmConfig
                     ''Add Data Page + CANH last byte
                     CANIDH13 = CANIDH13 Or CInt(view_inputs(i)(3))
 
-                    DatalenHighByte = CInt(view_inputs(i)(5))
+                    DataPosition = CInt(view_inputs(i)(5))
                 Case 1
                     PS = ID And &HFF
                     PF = (ID >> 8) And &HFF
 
-                    DatalenHighByte = CInt(view_inputs(i)(4))
+                    DataPosition = CInt(view_inputs(i)(4))
 
                 Case 2
                     PS = ID And &HFF
                     PF = (ID >> 8) And &HFF
                     CANIDH13 = (ID >> 16) And &H1FFF
 
-                    DatalenHighByte = CInt(view_inputs(i)(4))
+                    DataPosition = CInt(view_inputs(i)(4))
             End Select
 
             ' Registers are stored by offset from the smallest address, and gaps are filled with
@@ -546,11 +546,11 @@ Partial Public Class frmConfig
 
             If num_of_regs_high = 1 Then
                 ' A register's PGNArray_index is the byte offset of its data in the device's data
-                ' area: the message start plus DatalenHighByte - 1. Example: message at 16,
+                ' area: the message start plus DataPosition - 1. Example: message at 16,
                 ' position 3 gives 18. Bit 14 (&H4000) is the swap flag.
                 InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs _
                                     ) + (IndexFound_PF * Count_PS_inputs) _
-                                    + IndexFound_PS).PGNArray_index + DatalenHighByte - 1
+                                    + IndexFound_PS).PGNArray_index + DataPosition - 1
 
                 ''If Modbus master big endian but cancard little endian, or Modbus master little endian but cancard big endian, then set high bit 14 its Index , meaning rxdata need to swap
                 If cmbCANMode.SelectedIndex <> 0 Then
@@ -572,16 +572,16 @@ Partial Public Class frmConfig
 
                 If cmbCANMode.SelectedIndex = 0 Then
                     ''Add 2 here since we change num_of_regs_high to bytes
-                    InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1 + 2
+                    InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DataPosition - 1 + 2
                     ''dont need swap bit
                 Else
                     If cmbCANMode.SelectedIndex <> 0 Then
                         If cmbCANEndian.SelectedIndex = 0 Then
                             ''Add 2 here since we change num_of_regs_high to bytes
-                            InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1 + 2
+                            InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DataPosition - 1 + 2
                             ''dont need swap bit
                         Else
-                            InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1
+                            InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DataPosition - 1
                             InputRegister(Count_InputRegister).PGNArray_index = InputRegister(Count_InputRegister).PGNArray_index Or &H4000
                         End If
                     End If
@@ -596,14 +596,14 @@ Partial Public Class frmConfig
                 ''even quantity of data, swap data for odd register address number.
                 If cmbCANMode.SelectedIndex = 0 Then
                     If cmbCANEndian.SelectedIndex = 0 Then
-                        InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1
+                        InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DataPosition - 1
                         InputRegister(Count_InputRegister).PGNArray_index = InputRegister(Count_InputRegister).PGNArray_index Or &H4000
                     Else
-                        InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1
+                        InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DataPosition - 1
                         InputRegister(Count_InputRegister).PGNArray_index = InputRegister(Count_InputRegister).PGNArray_index Or &H4000
                     End If
                 Else
-                    InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1
+                    InputRegister(Count_InputRegister).PGNArray_index = PGNInfo_inputs((IndexFound * Count_PS_inputs * Count_PF_inputs) + (IndexFound_PF * Count_PS_inputs) + IndexFound_PS).PGNArray_index + DataPosition - 1
                     InputRegister(Count_InputRegister).PGNArray_index = InputRegister(Count_InputRegister).PGNArray_index Or &H4000
                 End If
             End If
@@ -879,18 +879,18 @@ Partial Public Class frmConfig
                     End If
                     PF = (ID >> 8) And &HFF
                     CANIDH13 = (ID >> 16) And &H3 ''include priority and  reserved bit
-                    DatalenHighByte = CInt(view_outputs(i)(6))
+                    DataPosition = CInt(view_outputs(i)(6))
                     Priority = CInt(view_outputs(i)(3))
                 Case 1
                     PS = ID And &HFF
                     PF = (ID >> 8) And &HFF
-                    DatalenHighByte = CInt(view_outputs(i)(4))
+                    DataPosition = CInt(view_outputs(i)(4))
                     CANID = ((ID And &HFFFF))
                 Case 2
                     PS = ID And &HFF
                     PF = (ID >> 8) And &HFF
                     CANIDH13 = (ID >> 16) And &H1FFF
-                    DatalenHighByte = CInt(view_outputs(i)(4))
+                    DataPosition = CInt(view_outputs(i)(4))
                     CANID = ((ID And &HFFFF))
             End Select
             Modbus_Address = CInt(view_outputs(i)(0))
@@ -923,7 +923,7 @@ Partial Public Class frmConfig
 
             If num_of_regs_high = 1 Then
                 OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS _
-                                                ).PGNArray_index + DatalenHighByte - 1
+                                                ).PGNArray_index + DataPosition - 1
                 ''If Modbus master big endian but cancard little endian, or Modbus master little endian but cancard big endian, then set high bit 14 its Index , meaning rxdata need to swap
                 If cmbCANMode.SelectedIndex <> 0 Then
                     If cmbCANEndian.SelectedIndex = 1 Then
@@ -935,13 +935,13 @@ Partial Public Class frmConfig
             ' swap flag is set, whatever the endian selection.
             If num_of_regs_high = 2 Then
                 If cmbCANMode.SelectedIndex = 0 Then
-                    OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1 + 2
+                    OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DataPosition - 1 + 2
                 Else
                     If cmbCANEndian.SelectedIndex = 0 Then
                         ''Add 2 here since we change num_of_regs_high to bytes
-                        OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1 + 2
+                        OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DataPosition - 1 + 2
                     Else
-                        OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1
+                        OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DataPosition - 1
                         OutputRegister(Count_OutputRegister).PGNArray_index = OutputRegister(Count_OutputRegister).PGNArray_index Or &H4000
                     End If
                 End If
@@ -952,14 +952,14 @@ Partial Public Class frmConfig
             If num_of_regs_high >= 3 Then
                 ''even quantity of data, swap data for odd register address number.
                 If cmbCANMode.SelectedIndex = 0 Then
-                    OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1
+                    OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DataPosition - 1
                     OutputRegister(Count_OutputRegister).PGNArray_index = OutputRegister(Count_OutputRegister).PGNArray_index Or &H4000
                 Else
                     If cmbCANEndian.SelectedIndex = 0 Then
-                        OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1
+                        OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DataPosition - 1
                         OutputRegister(Count_OutputRegister).PGNArray_index = OutputRegister(Count_OutputRegister).PGNArray_index Or &H4000
                     Else
-                        OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DatalenHighByte - 1
+                        OutputRegister(Count_OutputRegister).PGNArray_index = PGNInfo_outputs((IndexFound * Count_PS_outputs * Count_PF_outputs) + (IndexFound_PF * Count_PS_outputs) + IndexFound_PS).PGNArray_index + DataPosition - 1
                         OutputRegister(Count_OutputRegister).PGNArray_index = OutputRegister(Count_OutputRegister).PGNArray_index Or &H4000
                     End If
                 End If
